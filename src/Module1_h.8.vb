@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic
 Imports System
 Imports ZwSoft.ZwCAD.Runtime
 Imports ZwSoft.ZwCAD.ApplicationServices

@@ -1,0 +1,4 @@
+Public Class Form_pos
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,26 @@
+' Stand-in for ZwCAD's Geometry (not ZwCAD itself): the point type the plug-in calls.
+Namespace ZwSoft.ZwCAD.Geometry
+
+    Public Structure Point3d
+        Public ReadOnly X As Double
+        Public ReadOnly Y As Double
+        Public ReadOnly Z As Double
+        Public Sub New(x As Double, y As Double, z As Double)
+            Me.X = x
+            Me.Y = y
+            Me.Z = z
+        End Sub
+        Public Shared ReadOnly Property Origin As Point3d
+            Get
+                Return New Point3d(0, 0, 0)
+            End Get
+        End Property
+        Public Function DistanceTo(tocka As Point3d) As Double
+            Return Math.Sqrt((X - tocka.X) ^ 2 + (Y - tocka.Y) ^ 2 + (Z - tocka.Z) ^ 2)
+        End Function
+        Public Overrides Function ToString() As String
+            Return String.Format(Globalization.CultureInfo.InvariantCulture, "({0},{1},{2})", X, Y, Z)
+        End Function
+    End Structure
+
+End Namespace
