@@ -104,8 +104,8 @@ Partial Class Form_h1
         Me.ListView1.View = System.Windows.Forms.View.Details
         Me.ListView1.FullRowSelect = True
         Me.ListView1.Columns.Add("Dionica", 70)
-        Me.ListView1.Columns.Add("Uzvodno okno", 140)
-        Me.ListView1.Columns.Add("Nizvodno okno", 140)
+        Me.ListView1.Columns.Add("Od okna", 140)
+        Me.ListView1.Columns.Add("Do okna", 140)
         '
         'TextBox4
         '
