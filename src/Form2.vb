@@ -2550,7 +2550,7 @@ index0w:
 
         Button1.Text = Lista_Prijevod_Hidraulika(16) '"Zatvori"
 
-        Button2.Text = Lista_Prijevod_Hidraulika(55)
+        Button2.Text = Lista_Prijevod_Hidraulika(54) '"Ispiši na crtež"
 
         Button3.Text = Lista_Prijevod_Hidraulika(56) '"Izmjeni crtež prema predloženim profilima cijevi"
 
