@@ -43,14 +43,16 @@ Friend Module CrtezTestHelpers
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Runs akcija while a timer answers the first message box with its OK button; returns the box's text.</summary>
+    ''' <summary>Runs akcija while a timer closes the first message box; returns its caption and message
+    ''' (Mono draws the message itself and keeps it in the box's private field msgbox_text).</summary>
     Function UzPoruku(akcija As Action) As String
         Dim tekst As String = Nothing
         Dim prije = Application.OpenForms.Cast(Of Form)().ToList()
         Using sat As New Timer With {.Interval = 100}
             AddHandler sat.Tick, Sub()
                                      For Each f In Application.OpenForms.Cast(Of Form)().Except(prije).ToList()
-                                         tekst = String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text))
+                                         Dim poruka = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                         tekst = f.Text & vbLf & CStr(poruka?.GetValue(f))
                                          f.Close()
                                      Next
                                  End Sub
