@@ -8,13 +8,11 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
     Public Enum OpenMode
         ForRead = 0
         ForWrite = 1
-        ForNotify = 2
     End Enum
 
     Public Enum DxfCode
         [Operator] = -4
         Start = 0
-        Text = 1
         BlockName = 2
         LayerName = 8
         ExtendedDataAsciiString = 1000
@@ -31,7 +29,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         TextBase = 0
         TextBottom = 1
         TextVerticalMid = 2
-        TextTop = 3
     End Enum
 
     Public Structure ObjectId
@@ -54,20 +51,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         Public Sub New(ids As ObjectId())
             stavke.AddRange(ids)
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return stavke.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(i As Integer) As ObjectId
-            Get
-                Return stavke(i)
-            End Get
-        End Property
-        Public Function Add(id As ObjectId) As Integer
-            stavke.Add(id)
-            Return stavke.Count - 1
-        End Function
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Return stavke.GetEnumerator()
         End Function
@@ -92,9 +75,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         End Sub
         Public Sub New(ParamArray vrijednosti As TypedValue())
             stavke.AddRange(vrijednosti)
-        End Sub
-        Public Sub Add(vrijednost As TypedValue)
-            stavke.Add(vrijednost)
         End Sub
         Public Function AsArray() As TypedValue()
             Return stavke.ToArray()
@@ -161,8 +141,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
             idBroj = broj
         End Sub
         Public Sub UpgradeOpen()
-        End Sub
-        Public Sub DowngradeOpen()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
@@ -261,11 +239,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
             StartPoint = pocetak
             EndPoint = kraj
         End Sub
-        Public ReadOnly Property Length As Double
-            Get
-                Return StartPoint.DistanceTo(EndPoint)
-            End Get
-        End Property
         Public Overrides ReadOnly Property DxfIme As String
             Get
                 Return "LINE"
@@ -322,7 +295,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         Inherits DBObject
         Public Const ModelSpace As String = "*Model_Space"
         Private popis As New List(Of ObjectId)
-        Public Property Name As String = ""
 
         Public Function AppendEntity(ent As Entity) As ObjectId
             Database.Dodaj(ent)
@@ -391,9 +363,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
             Return upravitelj.Baza.Objekt(id)
         End Function
 
-        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
-            Return upravitelj.Baza.Objekt(id)
-        End Function
 
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
             If obj.ObjectId.IsNull Then upravitelj.Baza.Dodaj(obj)
@@ -425,11 +394,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
             otvorene.Add(tr)
             Return tr
         End Function
-        Public ReadOnly Property NumberOfActiveTransactions As Integer
-            Get
-                Return otvorene.Count
-            End Get
-        End Property
         Friend Sub Zavrsi(tr As Transaction)
             otvorene.Remove(tr)
         End Sub
@@ -449,7 +413,7 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
             Dim tablica As New BlockTable
             Dodaj(tablica)
             BlockTableId = tablica.ObjectId
-            modelSpace = New BlockTableRecord With {.Name = BlockTableRecord.ModelSpace}
+            modelSpace = New BlockTableRecord
             Dodaj(modelSpace)
             tablica.ModelSpaceId = modelSpace.ObjectId
             Dim aplikacije As New RegAppTable

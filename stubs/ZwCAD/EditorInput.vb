@@ -11,13 +11,11 @@ Namespace ZwSoft.ZwCAD.EditorInput
     Public Enum PromptStatus
         [Error] = -5001
         Cancel = -5002
-        None = 5000
         OK = 5100
     End Enum
 
     Public Enum SamplerStatus
         OK = 0
-        NoChange = 1
         Cancel = 2
     End Enum
 
@@ -33,11 +31,6 @@ Namespace ZwSoft.ZwCAD.EditorInput
         Friend Sub New(ids As ObjectId())
             Me.ids = ids
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return ids.Length
-            End Get
-        End Property
         Public Function GetObjectIds() As ObjectId()
             Return CType(ids.Clone(), ObjectId())
         End Function
@@ -106,10 +99,6 @@ Namespace ZwSoft.ZwCAD.EditorInput
         Private ReadOnly dokument As Document
         Friend Sub New(dokument As Document)
             Me.dokument = dokument
-        End Sub
-
-        Public Sub WriteMessage(poruka As String)
-            Console.Write(poruka)
         End Sub
 
         Public Function GetPoint(poruka As String) As PromptPointResult
