@@ -23,7 +23,7 @@ Module Domacin
         Dim dodatak = Path.GetFullPath(If(args.Length > 2, args(2), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DorvoVia.dll")))
 
         Dim db = ZwZamjena.Dxf.Ucitaj(crtez)
-        Core.Application.DocumentManager.MdiActiveDocument = New Document(db) With {.Name = crtez}
+        Core.Application.DocumentManager.MdiActiveDocument = New Document(db)
         Console.WriteLine("Crtež " & crtez & ": " & db.Entiteti.Count() & " entiteta.")
 
         Dim metoda = Assembly.LoadFrom(dodatak).GetTypes().

@@ -7,7 +7,6 @@ Namespace ZwSoft.ZwCAD.ApplicationServices
     Public Class Document
         Public ReadOnly Property Database As Database
         Public ReadOnly Property Editor As Editor
-        Public Property Name As String = ""
         Public Sub New(db As Database)
             Database = db
             Editor = New Editor(Me)

@@ -18,9 +18,6 @@ Namespace ZwSoft.ZwCAD.Geometry
         Public Function DistanceTo(tocka As Point3d) As Double
             Return Math.Sqrt((X - tocka.X) ^ 2 + (Y - tocka.Y) ^ 2 + (Z - tocka.Z) ^ 2)
         End Function
-        Public Overrides Function ToString() As String
-            Return String.Format(Globalization.CultureInfo.InvariantCulture, "({0},{1},{2})", X, Y, Z)
-        End Function
     End Structure
 
 End Namespace
