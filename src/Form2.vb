@@ -853,11 +853,13 @@ Public Class Form2
                     KRAJ_PRODULJAVANJA = m - 1
 
                     For s = POCETAK_PRODULJAVANJA To KRAJ_PRODULJAVANJA
-                        ' The first row of a channel only copies column 8 to column 9. Its entries
-                        ' in Lista_Protjecajne_površine_kanala2 and Lista_Qs are left as they are.
+                        ' The first row of a channel copies column 8 to column 9, and its _Lloyd_
+                        ' values (own plus inflow) start Lista_Protjecajne_površine_kanala2 and Lista_Qs.
                         If s = POCETAK_PRODULJAVANJA Then
 
                             DataGridView1.Rows(s).Cells(9).Value = DataGridView1.Rows(s).Cells(8).Value
+                            Lista_Protjecajne_površine_kanala2(s) = Lista_Koncentrirani_protok2_Lloyd_DVISA(s)
+                            Lista_Qs(s) = Lista_Količina_protoka2_Lloyd_DAVISA(s)
                         Else
 
                             Dim cc9 As Double = CDbl(DataGridView1.Rows(s - 1).Cells(9).Value) + CDbl(DataGridView1.Rows(s).Cells(8).Value)

@@ -53,6 +53,7 @@ Partial Module Module1_h
         End If
         puni_formu1()
         frm_H.Show()
+        screen_device = Screen.FromControl(frm_H).DeviceName
 
     End Sub
 

@@ -583,12 +583,12 @@ Partial Module Module1_h
                                 GLOBAL_DN = vrijednost_XDATA_F4
                             End If
                             If OID_DO = "OD" Then
-                                ' In the OD case F28 is subtracted once from F4. For example, F4
-                                ' "250" and F28 "10" give "240". CDbl parses with the current
+                                ' In the OD case F28, the wall, is subtracted twice from F4. For
+                                ' example, F4 "250" and F28 "10" give "230". CDbl parses with the current
                                 ' culture, which the separator pass matched. An empty or
                                 ' non-numeric F4 or F28 throws InvalidCastException, leaving the
                                 ' transaction uncommitted and later lines unread.
-                                GLOBAL_DN = (CDbl(vrijednost_XDATA_F4) - CDbl(vrijednost_XDATA_F28)).ToString
+                                GLOBAL_DN = (CDbl(vrijednost_XDATA_F4) - 2 * CDbl(vrijednost_XDATA_F28)).ToString
                             End If
                         End If
                     End If

@@ -106,9 +106,9 @@ Public Class PravilaTests
         CrtezTestHelpers.Dodaj(db, New Line(Point3d.Origin, New Point3d(10, 0, 0)), "ESS_KANAL_1", Cijev("C2", "PP", "315", "0", "12", "OD"), {"C2", "C2"})
         Module1_h.ocitaj_podatke_CIJEV("C1", "ESS_KANAL_1")
         Assert.Equal({"300", "50", "BC", polja}, {Module1_h.GLOBAL_DN, Module1_h.GLOBAL_DULJINA_CIJEVI, Module1_h.GLOBAL_MATERIJAL_CIJEVI_C, Module1_h.GLOBAL_PODACI_PRORACUNA})
-        ' OD: the stored outer size minus one wall, 315 - 12.
+        ' OD: the stored outer size minus two walls, 315 - 2 * 12.
         Module1_h.ocitaj_podatke_CIJEV("C2", "ESS_KANAL_1")
-        Assert.Equal({"303", "12", "OD"}, {Module1_h.GLOBAL_DN, Module1_h.GLOBAL_DEB_STJENKE_F2, Module1_h.GLOBAL_DN_ID_CIJEVI})
+        Assert.Equal({"291", "12", "OD"}, {Module1_h.GLOBAL_DN, Module1_h.GLOBAL_DEB_STJENKE_F2, Module1_h.GLOBAL_DN_ID_CIJEVI})
         Assert.Equal("0;0;0;Asfalt;0.90;0;0;Trava;0.4;0;0;Krov;1;0;0;0;0;0", Module1_h.GLOBAL_PODACI_PRORACUNA)
     End Sub
 
@@ -147,6 +147,28 @@ Public Class PravilaTests
         ' A 52.5 + 57.75 + 67.5, B 54 + 47.25, C 27; concentrated C3 5 and C6 3.
         Assert.Equal({"1", "1"}, {spoj(11), spoj(12)})
         Assert.Equal(52.5 + 57.75 + 67.5 + 54 + 47.25 + 27 + 5 + 3, Val(spoj(14)), 6)
+    End Sub
+
+    <Fact>
+    Public Sub Kanal_u_uzvodni_kraj_drugoga_ulazi_u_njegov_prvi_red_i_dalje()
+        Dim db = CrtezTestHelpers.Otvori()
+        ' Ogranak C (pipe C6: 27 l/s from 0.2 ha, 3 l/s concentrated) flows into RO-6, the upstream end of Ogranak B.
+        Krug(db, {"ElneVo_KANAL", "3"}, {"ElneVo_KANAL_POSTAVKE_3", "Ogranak C", "Oborinski", "0"}, {"ElneVo_KANAL3", "R6;C6;R7"})
+        Okno(db, "R7", "3", "RO-7")
+        CrtezTestHelpers.Dodaj(db, New Line(New Point3d(40, 0, 0), New Point3d(40, -20, 0)), "ESS_KANAL_3",
+                               Cijev("C6", "PVC", "250", "0;0;0;Asfalt;0.90;0.2;27;Trava;0.4;0;0;Krov;1;0;0;0;0;3", "7.3", "ID"), {"C6", "C6"})
+        Dim r = Redovi(80, 1)
+        ' Ogranak B's first row (C5: 54 l/s, 0.45 ha) and the row of Kolektor A it flows into at RO-2
+        ' (A 52.5 + 57.75 + 67.5 and 5 l/s concentrated, B 54 + 47.25, C 27 and 3 l/s; 2.75 ha).
+        Dim prvi = r.First(Function(red) red(0) = "Ogranak B")
+        Dim spoj = r.Single(Function(red) red(0) = "Kolektor A" And red(2) = "RO-2")
+        For Each slucaj In {({prvi, 54 + 27, 0.65, 3}), ({spoj, 306, 2.75, 8})}
+            Dim red = DirectCast(slucaj(0), String())
+            Dim povrsina = CDbl(slucaj(2))
+            Assert.Equal(Math.Round(CDbl(slucaj(1)) / (150 * povrsina), 4), Val(red(10)), 4)
+            Dim q = povrsina * Val(red(10)) * Val(red(11)) * Val(red(12)) * 150 + CDbl(slucaj(3))
+            Assert.InRange(Val(red(14)), q - 0.05, q + 0.05)
+        Next
     End Sub
 
     <Fact>
