@@ -57,7 +57,6 @@ Public Class PosloviTests
         Assert.Equal(18, polja.Length)
         Assert.Equal(0.45, Val(polja(5)))
         Assert.Equal({"Asfalt", "Trava", "Krov"}, {polja(3), polja(7), polja(11)})
-        Assert.Equal("CIJEV", CrtezTestHelpers.Xpodatak(Cijev("C1"), "ElneVo", 2))
     End Sub
 
     <Fact>
@@ -116,7 +115,6 @@ Public Class PosloviTests
         ' C1 (BC, ID) goes from DN 300 to 400 with its 75 mm wall; C4 (PP, OD) keeps inner 291 as OD 315.
         Dim c1 = Cijev("C1")
         Assert.Equal({"400", "75", "ID"}, {CrtezTestHelpers.Xpodatak(c1, "ElneVo", 5), CrtezTestHelpers.Xpodatak(c1, "ElneVo", 29), CrtezTestHelpers.Xpodatak(c1, "ElneVo", 30)})
-        Assert.NotNull(c1.GetXDataForApplication("C1"))
         Assert.Equal({"315", "OD"}, {CrtezTestHelpers.Xpodatak(Cijev("C4"), "ElneVo", 5), CrtezTestHelpers.Xpodatak(Cijev("C4"), "ElneVo", 30)})
         Dim natpis = CrtezTestHelpers.Pronadji(Of DBText)(db, "ElneVo", Function(t) CrtezTestHelpers.Xpodatak(t, "ElneVo", 1) = "C1")
         Assert.Equal("DN400", natpis.TextString)

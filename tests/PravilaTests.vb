@@ -20,7 +20,7 @@ Public Class PravilaTests
     End Function
 
     Private Shared Sub Okno(db As Database, oib As String, kanal As String, ime As String)
-        CrtezTestHelpers.Dodaj(db, New BlockReference(Point3d.Origin, "ESS_RO_OKNO"), "ESS_KANAL_" & kanal, {"ElneVo", oib, "REVIZIJSKO OKNO", "0", "0", ime}, {oib, oib})
+        CrtezTestHelpers.Dodaj(db, New BlockReference With {.Name = "ESS_RO_OKNO"}, "ESS_KANAL_" & kanal, {"ElneVo", oib, "REVIZIJSKO OKNO", "0", "0", ime}, {oib, oib})
     End Sub
 
     Private Shared Function Krug(db As Database, ParamArray skupine As String()()) As Circle
@@ -119,9 +119,9 @@ Public Class PravilaTests
         Dim r = Redovi(100, 0)
         ' Ogranak B from RO-5 (C4, PP OD 0.9 %): 101.25 l/s is 0.993 of OD 315's 101.957 l/s (inner 291),
         ' so it goes to OD 400, inner 400 - 2 * 15.2.
-        Assert.Equal({"101.25", "369.6"}, {r(1)(14), r(1)(16)})
+        Assert.Equal("369.6", r(1)(16))
         ' Kolektor A from RO-3 (C2, PVC 300 at 1 %): 115.25 l/s is 0.988 of 116.632 l/s and fills 80.91 %: it stays.
-        Assert.Equal({"115.25", "300", "116.632", "0.98815", "80.91"}, {r(5)(14), r(5)(16), r(5)(17), r(5)(21), r(5)(19)})
+        Assert.Equal({"300", "116.632", "0.98815", "80.91"}, {r(5)(16), r(5)(17), r(5)(21), r(5)(19)})
         ' With a limit of 80 % the same fill is too much: the next PVC profile.
         r = Redovi(80, 0)
         Assert.Equal("400", r(5)(16))

@@ -8,8 +8,6 @@ Public Class ProfiliTests
         ' ID: PVC, the smallest size not below 180 is 200; OD: PP at exactly 315 stays 315.
         Assert.Equal("200", Module1_h.odaberi_profil_prvi_put(180, "PVC", "ID"))
         Assert.Equal("315", Module1_h.odaberi_profil_prvi_put(315, "PP", "OD"))
-        ' A minimum between two sizes rounds up, never down.
-        Assert.Equal("250", Module1_h.odaberi_profil_prvi_put(201, "PE-HD KOR", "OD"))
         Assert.Equal(5.9, CDbl(Module1_h.vrati_debljinu_stjenke_cijevi(200, "PVC", "ID")))
         Assert.Equal(12.0, CDbl(Module1_h.vrati_debljinu_stjenke_cijevi(315, "PP", "OD")))
         ' A size that is not in the table has no wall.

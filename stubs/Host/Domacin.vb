@@ -1,7 +1,7 @@
 ' Stand-in for the ZwCAD host program (not ZwCAD itself). It does the host's part and no more:
 '   Host.exe <drawing.dxf> <COMMAND> [plug-in.dll]
 ' opens the drawing (the DXF subset of ZwZamjena.Dxf), loads the plug-in (default: DorvoVia.dll
-' beside this program), runs the method that carries CommandMethod(COMMAND), keeps the Windows
+' beside this program), runs the shared method that carries CommandMethod(COMMAND), keeps the Windows
 ' Forms message loop going while the plug-in's forms are open, answers the editor's point prompts
 ' from standard input ("x,y"; an empty line cancels) and saves the drawing back when the last form
 ' has closed.
@@ -27,7 +27,7 @@ Module Domacin
         Console.WriteLine("Crtež " & crtez & ": " & db.Entiteti.Count() & " entiteta.")
 
         Dim metoda = Assembly.LoadFrom(dodatak).GetTypes().
-            SelectMany(Function(t) t.GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance)).
+            SelectMany(Function(t) t.GetMethods(BindingFlags.Public Or BindingFlags.Static)).
             FirstOrDefault(Function(m) m.GetCustomAttributes(Of CommandMethodAttribute)().
                 Any(Function(a) String.Equals(a.GlobalName, naredba, StringComparison.OrdinalIgnoreCase)))
 
@@ -36,8 +36,7 @@ Module Domacin
         Else
             AddHandler Application.ThreadException, Sub(s, e) Console.Error.WriteLine(e.Exception.ToString())
             Console.WriteLine("Naredba: " & naredba)
-            Dim primjerak = If(metoda.IsStatic, Nothing, Activator.CreateInstance(metoda.DeclaringType))
-            metoda.Invoke(primjerak, Nothing)
+            metoda.Invoke(Nothing, Nothing)
             Do While Application.OpenForms.Count > 0
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)

@@ -26,7 +26,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
     End Enum
 
     Public Enum TextVerticalMode
-        TextBase = 0
         TextBottom = 1
         TextVerticalMid = 2
     End Enum
@@ -69,10 +68,8 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
     End Structure
 
     Public Class ResultBuffer
-        Implements IEnumerable(Of TypedValue), IDisposable
+        Implements IEnumerable(Of TypedValue)
         Private ReadOnly stavke As New List(Of TypedValue)
-        Public Sub New()
-        End Sub
         Public Sub New(ParamArray vrijednosti As TypedValue())
             stavke.AddRange(vrijednosti)
         End Sub
@@ -88,8 +85,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         Private Function GetEnumerator2() As IEnumerator Implements IEnumerable.GetEnumerator
             Return stavke.GetEnumerator()
         End Function
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     Public Class ResultBufferEnumerator
@@ -188,7 +183,7 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         End Function
 
         ''' <summary>Reading gives every application's xdata; setting replaces only the applications
-        ''' the buffer names (each 1001 item starts one), and one named with nothing after it is removed.</summary>
+        ''' the buffer names (each 1001 item starts one).</summary>
         Public Property XData As ResultBuffer
             Get
                 If xpodaci.Count = 0 Then Return Nothing
@@ -201,11 +196,7 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
                         If skupina IsNot Nothing Then
                             Dim ime = CStr(skupina(0).Value)
                             Dim mjesto = xpodaci.FindIndex(Function(s) String.Equals(CStr(s(0).Value), ime, StringComparison.OrdinalIgnoreCase))
-                            If mjesto >= 0 Then xpodaci.RemoveAt(mjesto)
-                            If skupina.Count > 1 Then
-                                If mjesto < 0 Then mjesto = xpodaci.Count
-                                xpodaci.Insert(mjesto, skupina.ToArray())
-                            End If
+                            If mjesto >= 0 Then xpodaci(mjesto) = skupina.ToArray() Else xpodaci.Add(skupina.ToArray())
                         End If
                         skupina = New List(Of TypedValue) From {tv}
                     ElseIf skupina IsNot Nothing Then
@@ -278,12 +269,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
         Inherits Entity
         Public Property Position As Point3d
         Public Property Name As String = ""
-        Public Sub New()
-        End Sub
-        Public Sub New(polozaj As Point3d, ime As String)
-            Position = polozaj
-            Name = ime
-        End Sub
         Public Overrides ReadOnly Property DxfIme As String
             Get
                 Return "INSERT"
@@ -400,7 +385,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
     End Class
 
     Public Class Database
-        Implements IDisposable
         Private ReadOnly objekti As New Dictionary(Of Long, DBObject)
         Private sljedeci As Long = 1
         Public ReadOnly Property TransactionManager As TransactionManager
@@ -462,9 +446,6 @@ Namespace ZwSoft.ZwCAD.DatabaseServices
                     objekti.Remove(broj)
                 End If
             Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 

@@ -63,8 +63,6 @@ Namespace ZwSoft.ZwCAD.EditorInput
 
     Public Class JigPromptPointOptions
         Public Property Message As String = ""
-        Public Sub New()
-        End Sub
         Public Sub New(message As String)
             Me.Message = message
         End Sub
@@ -120,8 +118,7 @@ Namespace ZwSoft.ZwCAD.EditorInput
         End Function
 
         Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult
-            Dim uvjeti = If(filter Is Nothing, New TypedValue() {}, filter.Vrijednosti)
-            Dim ids = dokument.Database.Entiteti.Where(Function(ent) Odgovara(ent, uvjeti)).Select(Function(ent) ent.ObjectId).ToArray()
+            Dim ids = dokument.Database.Entiteti.Where(Function(ent) Odgovara(ent, filter.Vrijednosti)).Select(Function(ent) ent.ObjectId).ToArray()
             If ids.Length = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
             Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(ids))
         End Function
@@ -157,10 +154,10 @@ Namespace ZwSoft.ZwCAD.EditorInput
                 Case DxfCode.Start
                     Return vrijednost.Split(","c).Any(Function(t) String.Equals(t.Trim(), ent.DxfIme, StringComparison.OrdinalIgnoreCase))
                 Case DxfCode.LayerName
-                    Return vrijednost.Split(","c).Any(Function(l) String.Equals(l.Trim(), ent.Layer, StringComparison.OrdinalIgnoreCase))
+                    Return String.Equals(vrijednost, ent.Layer, StringComparison.OrdinalIgnoreCase)
                 Case DxfCode.BlockName
                     Dim blok = TryCast(ent, BlockReference)
-                    Return blok IsNot Nothing AndAlso vrijednost.Split(","c).Any(Function(b) String.Equals(b.Trim(), blok.Name, StringComparison.OrdinalIgnoreCase))
+                    Return blok IsNot Nothing AndAlso String.Equals(vrijednost, blok.Name, StringComparison.OrdinalIgnoreCase)
                 Case DxfCode.ExtendedDataRegAppName
                     Return ent.GetXDataForApplication(vrijednost) IsNot Nothing
             End Select

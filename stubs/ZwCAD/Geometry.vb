@@ -15,9 +15,6 @@ Namespace ZwSoft.ZwCAD.Geometry
                 Return New Point3d(0, 0, 0)
             End Get
         End Property
-        Public Function DistanceTo(tocka As Point3d) As Double
-            Return Math.Sqrt((X - tocka.X) ^ 2 + (Y - tocka.Y) ^ 2 + (Z - tocka.Z) ^ 2)
-        End Function
     End Structure
 
 End Namespace
