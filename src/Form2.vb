@@ -853,8 +853,9 @@ Public Class Form2
                     KRAJ_PRODULJAVANJA = m - 1
 
                     For s = POCETAK_PRODULJAVANJA To KRAJ_PRODULJAVANJA
-                        ' The first row of a channel copies column 8 to column 9, and its _Lloyd_
-                        ' values (own plus inflow) start Lista_Protjecajne_površine_kanala2 and Lista_Qs.
+                        ' The first row of a channel copies column 8 to column 9, and its two
+                        ' _Lloyd_ values (own plus inflow) start Lista_Protjecajne_površine_kanala2
+                        ' and Lista_Qs.
                         If s = POCETAK_PRODULJAVANJA Then
 
                             DataGridView1.Rows(s).Cells(9).Value = DataGridView1.Rows(s).Cells(8).Value

@@ -584,8 +584,8 @@ Partial Module Module1_h
                             End If
                             If OID_DO = "OD" Then
                                 ' In the OD case F28, the wall, is subtracted twice from F4. For
-                                ' example, F4 "250" and F28 "10" give "230". CDbl parses with the current
-                                ' culture, which the separator pass matched. An empty or
+                                ' example, F4 "250" and F28 "10" give "230". CDbl parses with the
+                                ' current culture, which the separator pass matched. An empty or
                                 ' non-numeric F4 or F28 throws InvalidCastException, leaving the
                                 ' transaction uncommitted and later lines unread.
                                 GLOBAL_DN = (CDbl(vrijednost_XDATA_F4) - 2 * CDbl(vrijednost_XDATA_F28)).ToString
