@@ -649,6 +649,14 @@ Public Class Form2
         ' the new value.
         For xx = 0 To gornja_granica
 
+            ' A row that several channels flow into starts each pass with no inflow.
+            For R1 = 0 To DataGridView1.Rows.Count - 1
+                If InStr(1, DataGridView1.Rows(R1).Cells(6).Value, ";", CompareMethod.Binary) > 0 Then
+                    DataGridView1.Rows(R1).Cells(7).Value = "0"
+                    Lista_Koncentrirani_dotok2(R1) = "0"
+                    Lista_Količina_dotoka2(R1) = "0"
+                End If
+            Next
 
             Dim KRAJ_PRODULJAVANJA7 As Integer = 0
             For D1 = 0 To DataGridView1.Rows.Count - 1
@@ -732,10 +740,9 @@ Public Class Form2
                                 '####################################################################################
                                 Dim ppp() As String = T4.Split(";")
 
-                                ' With several inflowing channels the contributions must be added,
-                                ' so they are added only on the last pass. Earlier passes reset
-                                ' columns 7 and 8 and the inflow lists to "0", so the final pass
-                                ' adds each upstream channel exactly once.
+                                ' With several inflowing channels the contributions must be added:
+                                ' each upstream channel is added once per pass to the inflow values
+                                ' reset above, so the sums move one junction per pass.
                                 For pg = 0 To UBound(ppp)
                                     If ppp(pg) = pocinje_u_Ovom_Oknu Then
 
@@ -757,43 +764,31 @@ Public Class Form2
                                                         DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value = 0
                                                     End If
 
-                                                    If xx = gornja_granica Then
-                                                        Dim H3 As Double = (CDbl(DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value) + CDbl(DataGridView1.Rows(D1 - 1).Cells(9).Value))
-                                                        DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value = H3.ToString
+                                                    Dim H3 As Double = (CDbl(DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value) + CDbl(DataGridView1.Rows(D1 - 1).Cells(9).Value))
+                                                    DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value = H3.ToString
 
 
-                                                        Dim H7 As Double = (CDbl(DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(5).Value) + CDbl(DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value))
-                                                        DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(8).Value = H7.ToString
+                                                    Dim H7 As Double = (CDbl(DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(5).Value) + CDbl(DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value))
+                                                    DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(8).Value = H7.ToString
 
 
-                                                        Dim H8 As Double = (CDbl(Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Protjecajne_površine_kanala2(D1 - 1)))
+                                                    Dim H8 As Double = (CDbl(Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Protjecajne_površine_kanala2(D1 - 1)))
 
-                                                        Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3) = H8.ToString
+                                                    Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3) = H8.ToString
 
-                                                        Dim H4 As Double = (CDbl(Lista_Koncentrirani_protok2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3)))
+                                                    Dim H4 As Double = (CDbl(Lista_Koncentrirani_protok2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3)))
 
-                                                        Lista_Koncentrirani_protok2_Lloyd_DVISA(DataGridView1.Rows.Count - 1 - T3) = H4.ToString
+                                                    Lista_Koncentrirani_protok2_Lloyd_DVISA(DataGridView1.Rows.Count - 1 - T3) = H4.ToString
 
-                                                        '##########
+                                                    '##########
 
-                                                        Dim H81 As Double = (CDbl(Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Qs(D1 - 1)))
+                                                    Dim H81 As Double = (CDbl(Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Qs(D1 - 1)))
 
-                                                        Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3) = H81.ToString
+                                                    Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3) = H81.ToString
 
-                                                        Dim H5 As Double = (CDbl(Lista_Količina_protoka2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3)))
+                                                    Dim H5 As Double = (CDbl(Lista_Količina_protoka2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3)))
 
-                                                        Lista_Količina_protoka2_Lloyd_DAVISA(DataGridView1.Rows.Count - 1 - T3) = H5.ToString
-                                                    Else
-
-                                                        DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(7).Value = "0"
-                                                        DataGridView1.Rows(DataGridView1.Rows.Count - 1 - T3).Cells(8).Value = "0"
-
-                                                        Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3) = "0"
-                                                        Lista_Koncentrirani_protok2_Lloyd_DVISA(DataGridView1.Rows.Count - 1 - T3) = "0"
-                                                        Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3) = "0"
-                                                        Lista_Količina_protoka2_Lloyd_DAVISA(DataGridView1.Rows.Count - 1 - T3) = "0"
-
-                                                    End If
+                                                    Lista_Količina_protoka2_Lloyd_DAVISA(DataGridView1.Rows.Count - 1 - T3) = H5.ToString
 
                                                     Exit For
                                                 End If

@@ -131,22 +131,26 @@ Public Class PravilaTests
     <Fact>
     Public Sub Dva_kanala_u_isto_okno_zbrajaju_se_a_tip_0_daje_obican_zbroj()
         Dim db = CrtezTestHelpers.Otvori()
-        ' Ogranak C (pipe C6: 27 l/s from 0.2 ha, 3 l/s concentrated) also flows into RO-2 of Kolektor A.
-        Krug(db, {"ElneVo_KANAL", "3"}, {"ElneVo_KANAL_POSTAVKE_3", "Ogranak C", "Oborinski", "0"}, {"ElneVo_KANAL3", "R2;C6;R7"})
-        Okno(db, "R7", "3", "RO-7")
-        CrtezTestHelpers.Dodaj(db, New Line(New Point3d(40, 0, 0), New Point3d(40, -20, 0)), "ESS_KANAL_3",
-                               Cijev("C6", "PVC", "250", "0;0;0;Asfalt;0.90;0.2;27;Trava;0.4;0;0;Krov;1;0;0;0;0;3", "7.3", "ID"), {"C6", "C6"})
+        ' Ogranak C (C6: 27 l/s from 0.2 ha, 3 l/s concentrated) also flows into RO-2 of Kolektor A;
+        ' Ogranak D and E (C7, C8: 13.5 l/s from 0.1 ha each) both flow into RO-5 of Ogranak B.
+        For Each k In {({"3", "R2", "0.2;27", "3"}), ({"4", "R5", "0.1;13.5", "0"}), ({"5", "R5", "0.1;13.5", "0"})}
+            Dim ime = "Ogranak " & Chr(64 + CInt(k(0)))
+            Krug(db, {"ElneVo_KANAL", k(0)}, {"ElneVo_KANAL_POSTAVKE_" & k(0), ime, "Oborinski", "0"}, {"ElneVo_KANAL" & k(0), k(1) & ";C" & k(0) + 3 & ";R" & k(0) + 4})
+            Okno(db, "R" & k(0) + 4, k(0), "RO-" & k(0) + 4)
+            CrtezTestHelpers.Dodaj(db, New Line(New Point3d(40, 0, 0), New Point3d(40, -20, 0)), "ESS_KANAL_" & k(0),
+                                   Cijev("C" & k(0) + 3, "PVC", "250", "0;0;0;Asfalt;0.90;" & k(2) & ";Trava;0.4;0;0;Krov;1;0;0;0;0;" & k(3), "7.3", "ID"), {"C" & k(0) + 3, "C" & k(0) + 3})
+        Next
         Dim r = Redovi(80, 0)
         Dim zadnji = Function(kanal As String) r.Last(Function(red) red(0) = kanal)
         Dim spoj = r.Single(Function(red) red(0) = "Kolektor A" And red(2) = "RO-2")
         Assert.Equal({"Ogranak B", "Ogranak C"}, spoj(6).Split(";"c).OrderBy(Function(s) s))
-        ' Upstream area: both channels' cumulative areas (0.9 + 0.2); total with its own 0.6.
+        ' Upstream area: both channels' cumulative areas (0.9 + 0.2 + 0.2 of D and E through B); total with its own 0.6.
         Assert.Equal(Val(zadnji("Ogranak B")(9)) + Val(zadnji("Ogranak C")(9)), Val(spoj(7)), 6)
-        Assert.Equal(0.6 + 1.1, Val(spoj(8)), 6)
+        Assert.Equal(0.6 + 1.3, Val(spoj(8)), 6)
         ' tip 0: eta = phi = 1 and the flow is every upstream surface flow plus every concentrated inflow:
-        ' A 52.5 + 57.75 + 67.5, B 54 + 47.25, C 27; concentrated C3 5 and C6 3.
+        ' A 52.5 + 57.75 + 67.5, B 54 + 47.25, C 27, D and E 13.5 each; concentrated C3 5 and C6 3.
         Assert.Equal({"1", "1"}, {spoj(11), spoj(12)})
-        Assert.Equal(52.5 + 57.75 + 67.5 + 54 + 47.25 + 27 + 5 + 3, Val(spoj(14)), 6)
+        Assert.Equal(52.5 + 57.75 + 67.5 + 54 + 47.25 + 27 + 27 + 5 + 3, Val(spoj(14)), 6)
     End Sub
 
     <Fact>

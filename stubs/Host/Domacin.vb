@@ -37,7 +37,7 @@ Module Domacin
             AddHandler Application.ThreadException, Sub(s, e) Console.Error.WriteLine(e.Exception.ToString())
             Console.WriteLine("Naredba: " & naredba)
             metoda.Invoke(Nothing, Nothing)
-            Do While Application.OpenForms.Count > 0
+            Do While Application.OpenForms.Cast(Of Form)().Any(Function(f) Not f.IsDisposed)
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
