@@ -40,9 +40,9 @@ Partial Module Module1_h
 					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
 					Dim databaseBlockReferences As ZwSoft.ZwCAD.DatabaseServices.BlockReference = ent
 					Dim mCounter As Integer = 0
-					' The block's own layer is used here, not lejer_r. A block whose layer differs
-					' from lejer_r ends the whole call if it has no xdata for its own layer.
-					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication(databaseBlockReferences.Layer & "_P")
+					' Read under lejer_r, which the filter asked for, so a block on another layer
+					' does not end the call.
+					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication(lejer_r & "_P")
 					' Returning here leaves the transaction uncommitted, so label changes already
 					' made in this call are discarded, and the remaining blocks are not processed.
 					If ulazioIzlaz Is Nothing Then
@@ -166,7 +166,7 @@ Partial Module Module1_h
 					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
 					Dim databaseBlockReferences As ZwSoft.ZwCAD.DatabaseServices.BlockReference = ent
 					Dim mCounter As Integer = 0
-					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication(databaseBlockReferences.Layer & "_P")
+					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication(lejer_r & "_P")
 					' Returning here leaves the transaction uncommitted, so label changes already
 					' made in this call are discarded.
 					If ulazioIzlaz Is Nothing Then
@@ -267,7 +267,7 @@ Partial Module Module1_h
 				blockSelIds = New ObjectIdCollection(SSet.GetObjectIds())
 				Dim sirina_cijevi_s As String = ""
 				For Each blockSelId In blockSelIds
-					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
+					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForRead)
 					Dim mCounter As Integer = 0
 					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication("ElneVo_KANAL" & broj_s)
 					' Returns the default at once without looking at any further circles.
@@ -330,7 +330,7 @@ Partial Module Module1_h
 				blockSelIds = New ObjectIdCollection(SSet.GetObjectIds())
 				Dim sirina_cijevi_s As String = ""
 				For Each blockSelId In blockSelIds
-					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
+					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForRead)
 					Dim mCounter As Integer = 0
 					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication("ElneVo_KANAL" & broj_s)
 					If ulazioIzlaz Is Nothing Then

@@ -18,42 +18,6 @@ Partial Module Module1_h
         Dim acDoc As Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
 
-        ' These are declared once, outside the loop over lines. A field missing from a later
-        ' line's shorter xdata keeps the value read from the previous line, so the "0" default
-        ' only reaches the first line.
-        Dim ESSX_PODATAK1 As String = "0"
-        Dim ESSX_PODATAK2 As String = "0"
-        Dim ESSX_PODATAK3 As String = "0"
-        Dim ESSX_PODATAK4 As String = "0"
-        Dim ESSX_PODATAK5 As String = "0"
-        Dim ESSX_PODATAK6 As String = "0"
-        Dim ESSX_PODATAK7 As String = "0"
-        Dim ESSX_PODATAK8 As String = "0"
-        Dim ESSX_PODATAK9 As String = "0"
-        Dim ESSX_PODATAK10 As String = "0"
-        Dim ESSX_PODATAK11 As String = "0"
-        Dim ESSX_PODATAK12 As String = "0"
-        Dim ESSX_PODATAK13 As String = "0"
-        Dim ESSX_PODATAK14 As String = "0"
-        Dim ESSX_PODATAK15 As String = "0"
-        Dim ESSX_PODATAK16 As String = "0"
-        Dim ESSX_PODATAK17 As String = "0"
-        Dim ESSX_PODATAK18 As String = "0"
-        Dim ESSX_PODATAK19 As String = "0"
-        Dim ESSX_PODATAK20 As String = "0"
-        Dim ESSX_PODATAK21 As String = "0"
-        Dim ESSX_PODATAK22 As String = "0"
-        Dim ESSX_PODATAK23 As String = "0"
-        Dim ESSX_PODATAK24 As String = "0"
-        ' Holds the stored field 25, which is read and normalised but never written back. Position
-        ' 25 always receives the ESSX_PODATAK25 argument instead.
-        Dim ESSX_PODATAK25_STARI As String = "0"
-        Dim ESSX_PODATAK26 As String = "0"
-        Dim ESSX_PODATAK27 As String = "0"
-        Dim ESSX_PODATAK28 As String = "0"
-        Dim ESSX_PODATAK29 As String = "0"
-        Dim ESSX_PODATAK30 As String = "0"
-
 
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
@@ -83,6 +47,40 @@ Partial Module Module1_h
                 kolekcija_VALjkova = New ObjectIdCollection(selectionSet.GetObjectIds())
 
                 For Each oid_CIJEV As ObjectId In kolekcija_VALjkova
+                    ' Declared for each line, so a field missing from a shorter xdata list is "0"
+                    ' and not the value read from the previous line.
+                    Dim ESSX_PODATAK1 As String = "0"
+                    Dim ESSX_PODATAK2 As String = "0"
+                    Dim ESSX_PODATAK3 As String = "0"
+                    Dim ESSX_PODATAK4 As String = "0"
+                    Dim ESSX_PODATAK5 As String = "0"
+                    Dim ESSX_PODATAK6 As String = "0"
+                    Dim ESSX_PODATAK7 As String = "0"
+                    Dim ESSX_PODATAK8 As String = "0"
+                    Dim ESSX_PODATAK9 As String = "0"
+                    Dim ESSX_PODATAK10 As String = "0"
+                    Dim ESSX_PODATAK11 As String = "0"
+                    Dim ESSX_PODATAK12 As String = "0"
+                    Dim ESSX_PODATAK13 As String = "0"
+                    Dim ESSX_PODATAK14 As String = "0"
+                    Dim ESSX_PODATAK15 As String = "0"
+                    Dim ESSX_PODATAK16 As String = "0"
+                    Dim ESSX_PODATAK17 As String = "0"
+                    Dim ESSX_PODATAK18 As String = "0"
+                    Dim ESSX_PODATAK19 As String = "0"
+                    Dim ESSX_PODATAK20 As String = "0"
+                    Dim ESSX_PODATAK21 As String = "0"
+                    Dim ESSX_PODATAK22 As String = "0"
+                    Dim ESSX_PODATAK23 As String = "0"
+                    Dim ESSX_PODATAK24 As String = "0"
+                    ' Holds the stored field 25, which is read and normalised but never written back. Position
+                    ' 25 always receives the ESSX_PODATAK25 argument instead.
+                    Dim ESSX_PODATAK25_STARI As String = "0"
+                    Dim ESSX_PODATAK26 As String = "0"
+                    Dim ESSX_PODATAK27 As String = "0"
+                    Dim ESSX_PODATAK28 As String = "0"
+                    Dim ESSX_PODATAK29 As String = "0"
+                    Dim ESSX_PODATAK30 As String = "0"
 
                     ' Opened for write because XData is reassigned further down.
                     Dim ent_val_podatak As Entity = acTrans.GetObject(oid_CIJEV, OpenMode.ForWrite)
@@ -463,7 +461,7 @@ Partial Module Module1_h
                 ' the last one in the selection wins.
                 For Each oid_KANAL As ObjectId In kolekcija_VALjkova
 
-                    Dim ent_krug_podatak As Entity = acTrans.GetObject(oid_KANAL, OpenMode.ForWrite)
+                    Dim ent_krug_podatak As Entity = acTrans.GetObject(oid_KANAL, OpenMode.ForRead)
                     Dim brojac_podatak As Integer = 0
                     Dim rb As ResultBuffer = ent_krug_podatak.GetXDataForApplication("ElneVo_KANAL" + BROJ_S)
 
@@ -559,7 +557,7 @@ Partial Module Module1_h
 
                 For Each oid_KANAL As ObjectId In kolekcija_VALjkova
 
-                    Dim ent_krug_podatak As Entity = acTrans.GetObject(oid_KANAL, OpenMode.ForWrite)
+                    Dim ent_krug_podatak As Entity = acTrans.GetObject(oid_KANAL, OpenMode.ForRead)
                     Dim brojac_podatak As Integer = 0
                     Dim rb As ResultBuffer = ent_krug_podatak.GetXDataForApplication("ElneVo_KANAL" + BROJ_S)
 

@@ -14,36 +14,6 @@ Partial Module Module1_h
     Public Sub ocitaj_podatke_ro(ByVal oib_ob As String, lejer As String)
 
         Dim vrijednost_XDATA As String = "0"
-        Dim vrijednost_XDATA_F0 As String = "0"
-        Dim vrijednost_XDATA_F1 As String = "0"
-        Dim vrijednost_XDATA_F2 As String = "0"
-        Dim vrijednost_XDATA_F3 As String = "0"
-        Dim vrijednost_XDATA_F4 As String = "0"
-        Dim vrijednost_XDATA_F5 As String = "0"
-        Dim vrijednost_XDATA_F6 As String = "0"
-        Dim vrijednost_XDATA_F7 As String = "0"
-        Dim vrijednost_XDATA_F8 As String = "0"
-        Dim vrijednost_XDATA_F9 As String = "0"
-        Dim vrijednost_XDATA_F10 As String = "0"
-        Dim vrijednost_XDATA_F11 As String = "0"
-        Dim vrijednost_XDATA_F12 As String = "0"
-        Dim vrijednost_XDATA_F13 As String = "0"
-        Dim vrijednost_XDATA_F14 As String = "0"
-        Dim vrijednost_XDATA_F15 As String = "0"
-        Dim vrijednost_XDATA_F16 As String = "0"
-        Dim vrijednost_XDATA_F17 As String = "0"
-        Dim vrijednost_XDATA_F18 As String = "0"
-        Dim vrijednost_XDATA_F19 As String = "0"
-        Dim vrijednost_XDATA_F20 As String = "0"
-        Dim vrijednost_XDATA_F21 As String = "0"
-        Dim vrijednost_XDATA_F22 As String = "0"
-        Dim vrijednost_XDATA_F23 As String = "0"
-        Dim vrijednost_XDATA_F24 As String = "0"
-        Dim vrijednost_XDATA_F25 As String = "0"
-        Dim vrijednost_XDATA_F26 As String = "0"
-        Dim vrijednost_XDATA_F27 As String = "0"
-        Dim vrijednost_XDATA_F28 As String = "0"
-        Dim vrijednost_XDATA_F29 As String = "0"
 
         Dim doc As Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -67,8 +37,38 @@ Partial Module Module1_h
                 acObjIdColl = New ObjectIdCollection(SS.GetObjectIds())
 
                 For Each acObjId As Object In acObjIdColl
+                    Dim vrijednost_XDATA_F0 As String = "0"
+                    Dim vrijednost_XDATA_F1 As String = "0"
+                    Dim vrijednost_XDATA_F2 As String = "0"
+                    Dim vrijednost_XDATA_F3 As String = "0"
+                    Dim vrijednost_XDATA_F4 As String = "0"
+                    Dim vrijednost_XDATA_F5 As String = "0"
+                    Dim vrijednost_XDATA_F6 As String = "0"
+                    Dim vrijednost_XDATA_F7 As String = "0"
+                    Dim vrijednost_XDATA_F8 As String = "0"
+                    Dim vrijednost_XDATA_F9 As String = "0"
+                    Dim vrijednost_XDATA_F10 As String = "0"
+                    Dim vrijednost_XDATA_F11 As String = "0"
+                    Dim vrijednost_XDATA_F12 As String = "0"
+                    Dim vrijednost_XDATA_F13 As String = "0"
+                    Dim vrijednost_XDATA_F14 As String = "0"
+                    Dim vrijednost_XDATA_F15 As String = "0"
+                    Dim vrijednost_XDATA_F16 As String = "0"
+                    Dim vrijednost_XDATA_F17 As String = "0"
+                    Dim vrijednost_XDATA_F18 As String = "0"
+                    Dim vrijednost_XDATA_F19 As String = "0"
+                    Dim vrijednost_XDATA_F20 As String = "0"
+                    Dim vrijednost_XDATA_F21 As String = "0"
+                    Dim vrijednost_XDATA_F22 As String = "0"
+                    Dim vrijednost_XDATA_F23 As String = "0"
+                    Dim vrijednost_XDATA_F24 As String = "0"
+                    Dim vrijednost_XDATA_F25 As String = "0"
+                    Dim vrijednost_XDATA_F26 As String = "0"
+                    Dim vrijednost_XDATA_F27 As String = "0"
+                    Dim vrijednost_XDATA_F28 As String = "0"
+                    Dim vrijednost_XDATA_F29 As String = "0"
 
-                    Dim acEnt As Entity = tr.GetObject(acObjId, OpenMode.ForWrite)
+                    Dim acEnt As Entity = tr.GetObject(acObjId, OpenMode.ForRead)
 
                     If (TypeOf (acEnt) Is ZwSoft.ZwCAD.DatabaseServices.BlockReference) Then
                         Dim acLin As ZwSoft.ZwCAD.DatabaseServices.BlockReference = acEnt
@@ -281,36 +281,6 @@ Partial Module Module1_h
     Public Sub ocitaj_podatke_CIJEV(ByVal oib_ob As String, lejer As String)
 
         Dim vrijednost_XDATA As String = "0"
-        Dim vrijednost_XDATA_F0 As String = "0"
-        Dim vrijednost_XDATA_F1 As String = "0"
-        Dim vrijednost_XDATA_F2 As String = "0"
-        Dim vrijednost_XDATA_F3 As String = "0"
-        Dim vrijednost_XDATA_F4 As String = "0"
-        Dim vrijednost_XDATA_F5 As String = "0"
-        Dim vrijednost_XDATA_F6 As String = "0"
-        Dim vrijednost_XDATA_F7 As String = "0"
-        Dim vrijednost_XDATA_F8 As String = "0"
-        Dim vrijednost_XDATA_F9 As String = "0"
-        Dim vrijednost_XDATA_F10 As String = "0"
-        Dim vrijednost_XDATA_F11 As String = "0"
-        Dim vrijednost_XDATA_F12 As String = "0"
-        Dim vrijednost_XDATA_F13 As String = "0"
-        Dim vrijednost_XDATA_F14 As String = "0"
-        Dim vrijednost_XDATA_F15 As String = "0"
-        Dim vrijednost_XDATA_F16 As String = "0"
-        Dim vrijednost_XDATA_F17 As String = "0"
-        Dim vrijednost_XDATA_F18 As String = "0"
-        Dim vrijednost_XDATA_F19 As String = "0"
-        Dim vrijednost_XDATA_F20 As String = "0"
-        Dim vrijednost_XDATA_F21 As String = "0"
-        Dim vrijednost_XDATA_F22 As String = "0"
-        Dim vrijednost_XDATA_F23 As String = "0"
-        Dim vrijednost_XDATA_F24 As String = "0"
-        Dim vrijednost_XDATA_F25 As String = "0"
-        Dim vrijednost_XDATA_F26 As String = "0"
-        Dim vrijednost_XDATA_F27 As String = "0"
-        Dim vrijednost_XDATA_F28 As String = "0"
-        Dim vrijednost_XDATA_F29 As String = "0"
 
         Dim doc As Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -338,8 +308,38 @@ Partial Module Module1_h
                 acObjIdColl = New ObjectIdCollection(SS.GetObjectIds())
 
                 For Each acObjId As Object In acObjIdColl
+                    Dim vrijednost_XDATA_F0 As String = "0"
+                    Dim vrijednost_XDATA_F1 As String = "0"
+                    Dim vrijednost_XDATA_F2 As String = "0"
+                    Dim vrijednost_XDATA_F3 As String = "0"
+                    Dim vrijednost_XDATA_F4 As String = "0"
+                    Dim vrijednost_XDATA_F5 As String = "0"
+                    Dim vrijednost_XDATA_F6 As String = "0"
+                    Dim vrijednost_XDATA_F7 As String = "0"
+                    Dim vrijednost_XDATA_F8 As String = "0"
+                    Dim vrijednost_XDATA_F9 As String = "0"
+                    Dim vrijednost_XDATA_F10 As String = "0"
+                    Dim vrijednost_XDATA_F11 As String = "0"
+                    Dim vrijednost_XDATA_F12 As String = "0"
+                    Dim vrijednost_XDATA_F13 As String = "0"
+                    Dim vrijednost_XDATA_F14 As String = "0"
+                    Dim vrijednost_XDATA_F15 As String = "0"
+                    Dim vrijednost_XDATA_F16 As String = "0"
+                    Dim vrijednost_XDATA_F17 As String = "0"
+                    Dim vrijednost_XDATA_F18 As String = "0"
+                    Dim vrijednost_XDATA_F19 As String = "0"
+                    Dim vrijednost_XDATA_F20 As String = "0"
+                    Dim vrijednost_XDATA_F21 As String = "0"
+                    Dim vrijednost_XDATA_F22 As String = "0"
+                    Dim vrijednost_XDATA_F23 As String = "0"
+                    Dim vrijednost_XDATA_F24 As String = "0"
+                    Dim vrijednost_XDATA_F25 As String = "0"
+                    Dim vrijednost_XDATA_F26 As String = "0"
+                    Dim vrijednost_XDATA_F27 As String = "0"
+                    Dim vrijednost_XDATA_F28 As String = "0"
+                    Dim vrijednost_XDATA_F29 As String = "0"
 
-                    Dim acEnt As Entity = tr.GetObject(acObjId, OpenMode.ForWrite)
+                    Dim acEnt As Entity = tr.GetObject(acObjId, OpenMode.ForRead)
 
                     If (TypeOf (acEnt) Is ZwSoft.ZwCAD.DatabaseServices.Line) Then
                         Dim acLin As ZwSoft.ZwCAD.DatabaseServices.Line = acEnt

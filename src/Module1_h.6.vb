@@ -112,7 +112,7 @@ Partial Module Module1_h
                                     Dim acSSet2 As SelectionSet = acSSPrompt2.Value
                                     acBlkDefId2 = New ObjectIdCollection(acSSet2.GetObjectIds)
                                     For Each acObjId2 In acBlkDefId2
-                                        Dim acMLine5 As Entity = acTrans.GetObject(acObjId2, OpenMode.ForWrite)
+                                        Dim acMLine5 As Entity = acTrans.GetObject(acObjId2, OpenMode.ForRead)
                                         Dim IDK5 As Double = 0
                                         Dim acResBuf5 As ResultBuffer
 
@@ -240,7 +240,7 @@ Partial Module Module1_h
                                     Dim acSSet51 As SelectionSet = acSSPrompt51.Value
                                     acBlkDefId51 = New ObjectIdCollection(acSSet51.GetObjectIds)
                                     For Each acObjId51 In acBlkDefId51
-                                        Dim acMLine5 As Entity = acTrans.GetObject(acObjId51, OpenMode.ForWrite)
+                                        Dim acMLine5 As Entity = acTrans.GetObject(acObjId51, OpenMode.ForRead)
                                         Dim IDK5 As Double = 0
                                         Dim acResBuf5 As ResultBuffer
 

@@ -68,7 +68,7 @@ Partial Module Module1_h
                 ' Blocks are checked in selection order, and the first one that matches ends the
                 ' search.
                 For Each ptr As Object In filteredObjIds
-                    Dim Line As Entity = CType(MyTrans10.GetObject(ptr, OpenMode.ForWrite), Entity)
+                    Dim Line As Entity = CType(MyTrans10.GetObject(ptr, OpenMode.ForRead), Entity)
                     If TypeOf Line Is BlockReference Then
                         Dim bin As BlockReference = Line
                         ' Item 0 of the list returned by GetXDataForApplication is the application

@@ -15,39 +15,6 @@ Partial Module Module1_h
     ''' must handle all three.
     ''' </summary>
     Function SAZNAJ_IME_RO_A(ByVal oib_ob As String, ByVal broj_s As String)
-        ' Every field starts as "0", so a block with a shorter xdata list leaves the missing
-        ' fields at "0".
-        Dim RED_BROJ As String = "0"
-        Dim IME_STAMBENE_ZGRADE As String = "0"
-        Dim VRSTA_OBJEKTA As String = "0"
-        Dim OZNAKA_STANARA As String = "0"
-        Dim IME_PREZIME_STANARA As String = "0"
-        Dim IME_RO_A As String = "0"
-        Dim OIB_STANARA As String = "0"
-        Dim OZNAKA_STANA As String = "0"
-        Dim POVRSINA_STANA_M2 As String = "0"
-        Dim BROJ_IME_SKLOPA As String = "0"
-        Dim POVRSINA_REALNA_VANJSKIH_ZIDOVA_NIJE_KONACNO As String = "0"
-        Dim POVRSINA_REALNA_ZZ_NIJE_KONACNO As String = "0"
-        Dim POVRSINA_USREDNJENA_VANJSKIH_ZIDOVA As String = "0"
-        Dim POVRSINA_ODREDENA_PO_OBODU_VANJSKIH_ZIDOVA As String = "0"
-        Dim DULJINA_VANJSKOG_OBODA_ZGRADE_NIJE_KONACNO As String = "0"
-        Dim DULJINA_ZGRADE_NIJE_KONACNO As String = "0"
-        Dim DULJINA_ZZ_NIJE_KONACNO As String = "0"
-        Dim DULJINA_NEK_ZZ_NIJE_KONACNO As String = "0"
-        Dim BRUTO_POVRSINA_VANJSKIH_ZIDOVA_USREDNJENA_M2 As String = "0"
-        Dim BRUTO_POVRSINA_VANJSKIH_ZIDOVA_RE_PODATAK As String = "0"
-        Dim NETO_POVRSINA_PREMA_NORMATIVU_M2 As String = "0"
-        Dim ULAZNI_PODATAK_ZA_POVRSINU_M2 As String = "0"
-        Dim ULAZNI_PODATAK_ERROR_TRAZI_KONACNI_PODATAK As String = "0"
-        Dim NAPOMENA As String = "0"
-        Dim PODATAK_24 As String = "0"
-        Dim PODATAK_25 As String = "0"
-        Dim PODATAK_26 As String = "0"
-        Dim PODATAK_27 As String = "0"
-        Dim PODATAK_28 As String = "0"
-        Dim PODATAK_29 As String = "0"
-        Dim PODATAK_30 As String = "0"
 
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
@@ -75,8 +42,41 @@ Partial Module Module1_h
                 ids = New ObjectIdCollection(oSS.GetObjectIds())
 
                 For Each oId As ObjectId In ids
+                    ' Every field starts as "0" for each block, so a block with a shorter xdata list
+                    ' leaves the missing fields at "0".
+                    Dim RED_BROJ As String = "0"
+                    Dim IME_STAMBENE_ZGRADE As String = "0"
+                    Dim VRSTA_OBJEKTA As String = "0"
+                    Dim OZNAKA_STANARA As String = "0"
+                    Dim IME_PREZIME_STANARA As String = "0"
+                    Dim IME_RO_A As String = "0"
+                    Dim OIB_STANARA As String = "0"
+                    Dim OZNAKA_STANA As String = "0"
+                    Dim POVRSINA_STANA_M2 As String = "0"
+                    Dim BROJ_IME_SKLOPA As String = "0"
+                    Dim POVRSINA_REALNA_VANJSKIH_ZIDOVA_NIJE_KONACNO As String = "0"
+                    Dim POVRSINA_REALNA_ZZ_NIJE_KONACNO As String = "0"
+                    Dim POVRSINA_USREDNJENA_VANJSKIH_ZIDOVA As String = "0"
+                    Dim POVRSINA_ODREDENA_PO_OBODU_VANJSKIH_ZIDOVA As String = "0"
+                    Dim DULJINA_VANJSKOG_OBODA_ZGRADE_NIJE_KONACNO As String = "0"
+                    Dim DULJINA_ZGRADE_NIJE_KONACNO As String = "0"
+                    Dim DULJINA_ZZ_NIJE_KONACNO As String = "0"
+                    Dim DULJINA_NEK_ZZ_NIJE_KONACNO As String = "0"
+                    Dim BRUTO_POVRSINA_VANJSKIH_ZIDOVA_USREDNJENA_M2 As String = "0"
+                    Dim BRUTO_POVRSINA_VANJSKIH_ZIDOVA_RE_PODATAK As String = "0"
+                    Dim NETO_POVRSINA_PREMA_NORMATIVU_M2 As String = "0"
+                    Dim ULAZNI_PODATAK_ZA_POVRSINU_M2 As String = "0"
+                    Dim ULAZNI_PODATAK_ERROR_TRAZI_KONACNI_PODATAK As String = "0"
+                    Dim NAPOMENA As String = "0"
+                    Dim PODATAK_24 As String = "0"
+                    Dim PODATAK_25 As String = "0"
+                    Dim PODATAK_26 As String = "0"
+                    Dim PODATAK_27 As String = "0"
+                    Dim PODATAK_28 As String = "0"
+                    Dim PODATAK_29 As String = "0"
+                    Dim PODATAK_30 As String = "0"
                     Dim ent As Entity
-                    ent = trx.GetObject(oId, OpenMode.ForWrite)
+                    ent = trx.GetObject(oId, OpenMode.ForRead)
                     If TypeOf (ent) Is BlockReference Then
                         Dim br As BlockReference = ent
                         ' The xdata list starts with the registered app name entry, so position 0

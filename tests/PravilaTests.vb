@@ -110,6 +110,24 @@ Public Class PravilaTests
         Module1_h.ocitaj_podatke_CIJEV("C2", "ESS_KANAL_1")
         Assert.Equal({"291", "12", "OD"}, {Module1_h.GLOBAL_DN, Module1_h.GLOBAL_DEB_STJENKE_F2, Module1_h.GLOBAL_DN_ID_CIJEVI})
         Assert.Equal("0;0;0;Asfalt;0.90;0;0;Trava;0.4;0;0;Krov;1;0;0;0;0;0", Module1_h.GLOBAL_PODACI_PRORACUNA)
+        ' C3, read after C2, stores nothing past field 25: no wall and no ID/OD, so its DN as stored.
+        CrtezTestHelpers.Dodaj(db, New Line(Point3d.Origin, New Point3d(0, 8, 0)), "ESS_KANAL_1", Cijev("C3", "PVC", "250", "0", "7.3", "ID").Take(26).ToArray(), {"C3", "C3"})
+        Module1_h.ocitaj_podatke_CIJEV("C3", "ESS_KANAL_1")
+        Assert.Equal({"250", "0", "0"}, {Module1_h.GLOBAL_DN, Module1_h.GLOBAL_DEB_STJENKE_F2, Module1_h.GLOBAL_DN_ID_CIJEVI})
+    End Sub
+
+    <Fact>
+    Public Sub Okno_bez_imena_ne_preuzima_ime_prethodnog_bloka()
+        Dim db = CrtezTestHelpers.Novi()
+        ' R1 is named; R2, read after it, stores only its id and type. A block still carrying R2's
+        ' application comes before it with another id.
+        Okno(db, "R1", "1", "RO-1")
+        CrtezTestHelpers.Dodaj(db, New BlockReference With {.Name = "ESS_RO_OKNO"}, "ESS_KANAL_1", {"ElneVo", "R9", "REVIZIJSKO OKNO", "0", "0", "RO-9"}, {"R2", "R2"})
+        CrtezTestHelpers.Dodaj(db, New BlockReference With {.Name = "ESS_RO_OKNO"}, "ESS_KANAL_1", {"ElneVo", "R2", "REVIZIJSKO OKNO"}, {"R2", "R2"})
+        Module1_h.GLOBAL_NAZIV_OKNA = "0"
+        Module1_h.ocitaj_podatke_ro("R2", "ESS_KANAL_1")
+        Assert.Equal("0", Module1_h.GLOBAL_NAZIV_OKNA)
+        Assert.Equal("0", Module1_h.SAZNAJ_IME_RO_A("R2", "1"))
     End Sub
 
     <Fact>
@@ -199,13 +217,16 @@ Public Class PravilaTests
     End Sub
 
     <Fact>
-    Public Sub Spremanje_ne_dira_liniju_koja_nije_cijev()
+    Public Sub Spremanje_ne_dira_liniju_koja_nije_cijev_a_kracoj_cijevi_dopunjuje_nule()
         Dim db = CrtezTestHelpers.Novi()
         Dim x = Cijev("K1", "PVC", "250", "0", "7.3", "ID")
         x(2) = "KANAL"
         Dim linija = CrtezTestHelpers.Dodaj(db, New Line(Point3d.Origin, New Point3d(10, 0, 0)), "ESS_KANAL_1", x, {"K1", "K1"})
+        ' A pipe with the same application after it stores nothing past field 25.
+        Dim kraca = CrtezTestHelpers.Dodaj(db, New Line(Point3d.Origin, New Point3d(0, 10, 0)), "ESS_KANAL_1", Cijev("K1", "PVC", "250", "0", "7.3", "ID").Take(26).ToArray(), {"K1", "K1"})
         Module1_h.SET_ESSxHIDRO("K1", "1;2;3")
         Assert.Equal(x, linija.GetXDataForApplication("ElneVo").AsArray().Select(Function(t) CStr(t.Value)))
+        Assert.Equal({"1;2;3", "0", "0", "0", "0", "0"}, kraca.GetXDataForApplication("ElneVo").AsArray().Skip(25).Select(Function(t) CStr(t.Value)))
     End Sub
 
     <Fact>
