@@ -1490,12 +1490,12 @@ index0w:
 
         Dim pivot8 As Integer = 0
         ' Sheets hold 35 rows each and the count is rounded up, e.g. 50 → 1 full + 1 partial = 2.
-        If centar_uzduzni < 35 Then
+        If centar_uzduzni < 36 Then
             broj_zaglavlja = 1
         Else
-            pivot8 = (centar_uzduzni + 1) Mod 35
+            pivot8 = centar_uzduzni Mod 35
             If pivot8 = 0 Then
-                broj_zaglavlja = (centar_uzduzni + 1) \ 35
+                broj_zaglavlja = centar_uzduzni \ 35
             Else
                 broj_zaglavlja = (centar_uzduzni \ 35) + 1
             End If
