@@ -73,8 +73,8 @@ Partial Module Module1_h
                     Dim ESSX_PODATAK22 As String = "0"
                     Dim ESSX_PODATAK23 As String = "0"
                     Dim ESSX_PODATAK24 As String = "0"
-                    ' Holds the stored field 25, which is read and normalised but never written back. Position
-                    ' 25 always receives the ESSX_PODATAK25 argument instead.
+                    ' Holds the stored field 25, which is read and normalised but never written
+                    ' back. Position 25 always receives the ESSX_PODATAK25 argument instead.
                     Dim ESSX_PODATAK25_STARI As String = "0"
                     Dim ESSX_PODATAK26 As String = "0"
                     Dim ESSX_PODATAK27 As String = "0"

@@ -42,8 +42,8 @@ Partial Module Module1_h
                 ids = New ObjectIdCollection(oSS.GetObjectIds())
 
                 For Each oId As ObjectId In ids
-                    ' Every field starts as "0" for each block, so a block with a shorter xdata list
-                    ' leaves the missing fields at "0".
+                    ' Every field starts as "0" for each block, so a block with a shorter xdata
+                    ' list leaves the missing fields at "0".
                     Dim RED_BROJ As String = "0"
                     Dim IME_STAMBENE_ZGRADE As String = "0"
                     Dim VRSTA_OBJEKTA As String = "0"
