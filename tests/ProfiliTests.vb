@@ -1,6 +1,6 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>The profile tables the automatic sizing rests on (Module1_h.3.vb).</summary>
+''' <summary>The profile tables the automatic sizing rests on (Module1_h.ProfiliCijevi.vb).</summary>
 Public Class ProfiliTests
 
     <Fact>
