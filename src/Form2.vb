@@ -1044,7 +1044,7 @@ index00:
                         KORISITI_AUTOMATSKO_DIMENZIONIRANJE = 0
 
                         Dim Naslov0 = "ElneVo - Upozorenje"
-                        Dim Naslov01 = Lista_Prijevod_Hidraulika(99) & Chr(13) & Chr(10) & Lista_Prijevod_Hidraulika(100) & MINIMALNI_PROFIL_CIJEVI.ToString & " mm !" & Chr(13) & Chr(10) & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
+                        Dim Naslov01 = Lista_Prijevod_Hidraulika(99) & vbCrLf & Lista_Prijevod_Hidraulika(100) & MINIMALNI_PROFIL_CIJEVI.ToString & " mm !" & vbCrLf & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
 
                         MsgBox(Naslov01, , Naslov0)
 
@@ -1238,7 +1238,7 @@ index0w:
                     ' entries.
                     If I1 > ODNOS_Q.Count - 1 Then
                         Dim Naslov0 = "ElneVo - Upozorenje"
-                        Dim Naslov01 = Lista_Prijevod_Hidraulika(102) & DataGridView1.Rows(s).Cells(0).Value & Chr(13) & Chr(10) & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
+                        Dim Naslov01 = Lista_Prijevod_Hidraulika(102) & DataGridView1.Rows(s).Cells(0).Value & vbCrLf & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
 
                         MsgBox(Naslov01, , Naslov0)
                         Me.Close()
@@ -1292,7 +1292,7 @@ index0w:
                     If jioi2 > 100 Then
 
                         Dim Naslov0 = "ElneVo - Upozorenje"
-                        Dim Naslov01 = Lista_Prijevod_Hidraulika(102) & DataGridView1.Rows(s).Cells(0).Value & Chr(13) & Chr(10) & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
+                        Dim Naslov01 = Lista_Prijevod_Hidraulika(102) & DataGridView1.Rows(s).Cells(0).Value & vbCrLf & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
 
                         MsgBox(Naslov01, , Naslov0)
                         Me.Close()
@@ -1334,7 +1334,7 @@ index0w:
 
                     If ITERATOR4 > ODNOS_Q.Count - 1 Then
                         Dim Naslov0 = "ElneVo - Upozorenje"
-                        Dim Naslov01 = Lista_Prijevod_Hidraulika(102) & DataGridView1.Rows(s).Cells(0).Value & Chr(13) & Chr(10) & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
+                        Dim Naslov01 = Lista_Prijevod_Hidraulika(102) & DataGridView1.Rows(s).Cells(0).Value & vbCrLf & Lista_Prijevod_Hidraulika(101) & DataGridView1.Rows(s).Cells(1).Value & " - " & DataGridView1.Rows(s).Cells(2).Value
 
                         MsgBox(Naslov01, , Naslov0)
                         Me.Close()
@@ -2079,9 +2079,8 @@ index0w:
             Dim MM As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
             Dim objResult As PromptSelectionResult = MM.SelectAll(oFilter)
             Dim siset As SelectionSet
-            ' 5100 is PromptStatus.OK. For any other status the collection stays empty and nothing
-            ' changes.
-            If objResult.Status = 5100 Then
+            ' For any status other than OK the collection stays empty and nothing changes.
+            If objResult.Status = PromptStatus.OK Then
                 siset = objResult.Value()
                 acSSet = New ObjectIdCollection(siset.GetObjectIds)
             End If
@@ -2370,7 +2369,7 @@ index0w:
             Dim MM As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
             Dim objResult As PromptSelectionResult = MM.SelectAll(oFilter)
             Dim siset As SelectionSet
-            If objResult.Status = 5100 Then
+            If objResult.Status = PromptStatus.OK Then
                 siset = objResult.Value()
                 acSSet = New ObjectIdCollection(siset.GetObjectIds)
             End If

@@ -500,8 +500,8 @@ Partial Module Module1_h
         Else
 
             Dim vrati As String
-            ' Chr(59) is ";". Empty segments are kept, so "A;;B" reverses to "B;;A".
-            Dim array_OIB As String() = OIB_POSTOJECEG_KANALA.Split(New Char() {Chr(59)})
+            ' Empty segments are kept, so "A;;B" reverses to "B;;A".
+            Dim array_OIB As String() = OIB_POSTOJECEG_KANALA.Split(";"c)
             Dim text_za_slanje As String = ""
             Dim iD As Integer = UBound(array_OIB)
             For I = 0 To UBound(array_OIB)
@@ -596,7 +596,7 @@ Partial Module Module1_h
         Else
 
             Dim vrati As String
-            Dim array_OIB As String() = OIB_POSTOJECEG_KANALA.Split(New Char() {Chr(59)})
+            Dim array_OIB As String() = OIB_POSTOJECEG_KANALA.Split(";"c)
             Dim text_za_slanje As String = ""
             Dim iD As Integer = UBound(array_OIB)
             For I = 0 To UBound(array_OIB)

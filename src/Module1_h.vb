@@ -82,10 +82,10 @@ Partial Module Module1_h
     Public kut180 As Double = 3.1415926536
     Public kut90 As Double = 1.5707963268
     Public kut0 As Double = 0
-    Public kut45 As Double = (1.5707963268) / 2
-    Public kut360 As Double = 3.1415926536 * 2
+    Public kut45 As Double = kut90 / 2
+    Public kut360 As Double = kut180 * 2
     Public kut225 As Double = 3.926990817
-    Public kut135 As Double = 1.5707963268 + (1.5707963268 / 2)
+    Public kut135 As Double = kut90 + kut45
 
     Public kut315 As Double = 5.4977871438
     Declare Auto Function SetFocus Lib "user32.dll" Alias "SetFocus" (ByVal hWnd As IntPtr) As IntPtr
