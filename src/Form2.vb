@@ -35,7 +35,7 @@ Public Class Form2
         Dim Lista_Koncentrirani_dotok2 As New List(Of String)
         Dim Lista_Koncentrirani_protok2 As New List(Of String)
         Dim Lista_Protjecajne_površine_kanala2 As New List(Of String)
-        Dim Lista_Koncentrirani_protok2_Lloyd_DVISA As New List(Of String)
+        Dim Lista_Koncentrirani_protok2_Lloyd_DAVISA As New List(Of String)
         Dim Lista_Količina_protoka2 As New List(Of String)
         Dim Lista_Količina_dotoka2 As New List(Of String)
         Dim Lista_Količina_protoka2_Lloyd_DAVISA As New List(Of String)
@@ -107,7 +107,7 @@ Public Class Form2
                                     Lista_Koncentrirani_protok2.Add("0")
                                     Lista_Koncentrirani_dotok2.Add("0")
                                     Lista_Protjecajne_površine_kanala2.Add("0")
-                                    Lista_Koncentrirani_protok2_Lloyd_DVISA.Add("0")
+                                    Lista_Koncentrirani_protok2_Lloyd_DAVISA.Add("0")
 
                                     Lista_Oib_cijevi_f2.Add("0")
                                     Lista_ID_OD_cijevi_f2.Add("0")
@@ -194,7 +194,7 @@ Public Class Form2
 
 
                                     Lista_Koncentrirani_protok2(red_broj) = FF10.ToString
-                                    Lista_Koncentrirani_protok2_Lloyd_DVISA(red_broj) = FF10.ToString
+                                    Lista_Koncentrirani_protok2_Lloyd_DAVISA(red_broj) = FF10.ToString
                                     Lista_Protjecajne_površine_kanala2(red_broj) = FF10.ToString
                                     Dim komad As Double = 0
                                     Dim suma_P_komadic As Double = 0
@@ -316,7 +316,7 @@ Public Class Form2
                                         Lista_Koncentrirani_protok2.Add("0")
                                         Lista_Koncentrirani_dotok2.Add("0")
                                         Lista_Protjecajne_površine_kanala2.Add("0")
-                                        Lista_Koncentrirani_protok2_Lloyd_DVISA.Add("0")
+                                        Lista_Koncentrirani_protok2_Lloyd_DAVISA.Add("0")
 
                                         Lista_Oib_cijevi_f2.Add("0")
                                         Lista_ID_OD_cijevi_f2.Add("0")
@@ -336,7 +336,7 @@ Public Class Form2
                                         Lista_Koncentrirani_protok2.Add("0")
                                         Lista_Koncentrirani_dotok2.Add("0")
                                         Lista_Protjecajne_površine_kanala2.Add("0")
-                                        Lista_Koncentrirani_protok2_Lloyd_DVISA.Add("0")
+                                        Lista_Koncentrirani_protok2_Lloyd_DAVISA.Add("0")
 
                                         Lista_Oib_cijevi_f2.Add("0")
                                         Lista_ID_OD_cijevi_f2.Add("0")
@@ -363,7 +363,7 @@ Public Class Form2
                                         Lista_Koncentrirani_protok2.Add("0")
                                         Lista_Koncentrirani_dotok2.Add("0")
                                         Lista_Protjecajne_površine_kanala2.Add("0")
-                                        Lista_Koncentrirani_protok2_Lloyd_DVISA.Add("0")
+                                        Lista_Koncentrirani_protok2_Lloyd_DAVISA.Add("0")
 
                                         Lista_Oib_cijevi_f2.Add("0")
                                         Lista_ID_OD_cijevi_f2.Add("0")
@@ -448,7 +448,7 @@ Public Class Form2
                                         DataGridView1.Rows(red_broj).Cells(14).Value = FF10.ToString
 
                                         Lista_Koncentrirani_protok2(red_broj) = FF10.ToString
-                                        Lista_Koncentrirani_protok2_Lloyd_DVISA(red_broj) = FF10.ToString
+                                        Lista_Koncentrirani_protok2_Lloyd_DAVISA(red_broj) = FF10.ToString
 
 
                                         If DataGridView1.Rows(red_broj - 1).Cells(9).Value <> "" Then
@@ -714,7 +714,7 @@ Public Class Form2
 
                                                 Dim H4 As Double = CDbl(Lista_Koncentrirani_protok2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3))
 
-                                                Lista_Koncentrirani_protok2_Lloyd_DVISA(DataGridView1.Rows.Count - 1 - T3) = H4.ToString
+                                                Lista_Koncentrirani_protok2_Lloyd_DAVISA(DataGridView1.Rows.Count - 1 - T3) = H4.ToString
 
                                                 Dim H5 As Double = CDbl(Lista_Količina_protoka2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Količina_dotoka2(DataGridView1.Rows.Count - 1 - T3))
 
@@ -778,7 +778,7 @@ Public Class Form2
 
                                                     Dim H4 As Double = (CDbl(Lista_Koncentrirani_protok2(DataGridView1.Rows.Count - 1 - T3)) + CDbl(Lista_Koncentrirani_dotok2(DataGridView1.Rows.Count - 1 - T3)))
 
-                                                    Lista_Koncentrirani_protok2_Lloyd_DVISA(DataGridView1.Rows.Count - 1 - T3) = H4.ToString
+                                                    Lista_Koncentrirani_protok2_Lloyd_DAVISA(DataGridView1.Rows.Count - 1 - T3) = H4.ToString
 
                                                     '##########
 
@@ -854,14 +854,14 @@ Public Class Form2
                         If s = POCETAK_PRODULJAVANJA Then
 
                             DataGridView1.Rows(s).Cells(9).Value = DataGridView1.Rows(s).Cells(8).Value
-                            Lista_Protjecajne_površine_kanala2(s) = Lista_Koncentrirani_protok2_Lloyd_DVISA(s)
+                            Lista_Protjecajne_površine_kanala2(s) = Lista_Koncentrirani_protok2_Lloyd_DAVISA(s)
                             Lista_Qs(s) = Lista_Količina_protoka2_Lloyd_DAVISA(s)
                         Else
 
                             Dim cc9 As Double = CDbl(DataGridView1.Rows(s - 1).Cells(9).Value) + CDbl(DataGridView1.Rows(s).Cells(8).Value)
                             DataGridView1.Rows(s).Cells(9).Value = cc9.ToString
 
-                            Dim c1234 As Double = CDbl(Lista_Protjecajne_površine_kanala2(s - 1)) + CDbl(Lista_Koncentrirani_protok2_Lloyd_DVISA(s))
+                            Dim c1234 As Double = CDbl(Lista_Protjecajne_površine_kanala2(s - 1)) + CDbl(Lista_Koncentrirani_protok2_Lloyd_DAVISA(s))
                             Lista_Protjecajne_površine_kanala2(s) = c1234.ToString
 
                             Dim c1235 As Double = CDbl(Lista_Qs(s - 1)) + CDbl(Lista_Količina_protoka2_Lloyd_DAVISA(s))
@@ -2037,7 +2037,7 @@ index0w:
         Dim Ref_ESS_STIL As String = "0"
         Dim Ref_NAZIV_HIDRAULICKOG_DIJELA As String = "0"
         Dim Ref_STACIONAZA As String = "0"
-        Dim Ref_NAGIB_CIJEVI As String = "0"
+        Dim Ref_DN_CIJEVI As String = "0"
         Dim Ref_DULJINA_DIONICE_M As String = "0"
         Dim Ref_PROTJECNA_POVRSINA_UKUPNO As String = "0"
         Dim Ref_PROTJECNA_POVRSINA_KOMPAKTNA As String = "0"
@@ -2125,7 +2125,7 @@ index0w:
                         If JJ1 = 2 Then Ref_ESS_STIL = acTypValue.Value.ToString
                         If JJ1 = 3 Then Ref_NAZIV_HIDRAULICKOG_DIJELA = acTypValue.Value.ToString
                         If JJ1 = 4 Then Ref_STACIONAZA = acTypValue.Value.ToString
-                        If JJ1 = 5 Then Ref_NAGIB_CIJEVI = acTypValue.Value.ToString
+                        If JJ1 = 5 Then Ref_DN_CIJEVI = acTypValue.Value.ToString
                         If JJ1 = 6 Then Ref_DULJINA_DIONICE_M = acTypValue.Value.ToString
                         If JJ1 = 7 Then Ref_PROTJECNA_POVRSINA_UKUPNO = acTypValue.Value.ToString
                         If JJ1 = 8 Then Ref_PROTJECNA_POVRSINA_KOMPAKTNA = acTypValue.Value.ToString
@@ -2169,7 +2169,7 @@ index0w:
                         Ref_ESS_STIL = Ref_ESS_STIL.Replace(",", ".")
                         Ref_NAZIV_HIDRAULICKOG_DIJELA = Ref_NAZIV_HIDRAULICKOG_DIJELA.Replace(",", ".")
                         Ref_STACIONAZA = Ref_STACIONAZA.Replace(",", ".")
-                        Ref_NAGIB_CIJEVI = Ref_NAGIB_CIJEVI.Replace(",", ".")
+                        Ref_DN_CIJEVI = Ref_DN_CIJEVI.Replace(",", ".")
                         Ref_DULJINA_DIONICE_M = Ref_DULJINA_DIONICE_M.Replace(",", ".")
                         Ref_PROTJECNA_POVRSINA_UKUPNO = Ref_PROTJECNA_POVRSINA_UKUPNO.Replace(",", ".")
                         Ref_PROTJECNA_POVRSINA_KOMPAKTNA = Ref_PROTJECNA_POVRSINA_KOMPAKTNA.Replace(",", ".")
@@ -2202,7 +2202,7 @@ index0w:
                         Ref_ESS_STIL = Ref_ESS_STIL.Replace(".", ",")
                         Ref_NAZIV_HIDRAULICKOG_DIJELA = Ref_NAZIV_HIDRAULICKOG_DIJELA.Replace(".", ",")
                         Ref_STACIONAZA = Ref_STACIONAZA.Replace(".", ",")
-                        Ref_NAGIB_CIJEVI = Ref_NAGIB_CIJEVI.Replace(".", ",")
+                        Ref_DN_CIJEVI = Ref_DN_CIJEVI.Replace(".", ",")
                         Ref_DULJINA_DIONICE_M = Ref_DULJINA_DIONICE_M.Replace(".", ",")
                         Ref_PROTJECNA_POVRSINA_UKUPNO = Ref_PROTJECNA_POVRSINA_UKUPNO.Replace(".", ",")
                         Ref_PROTJECNA_POVRSINA_KOMPAKTNA = Ref_PROTJECNA_POVRSINA_KOMPAKTNA.Replace(".", ",")
@@ -2241,12 +2241,12 @@ index0w:
                                 ' for that row.
                                 If Ref_OIB = Lista_Oib_cijevi_f2(xCIJ) Then
 
-                                    ' Field 5 (Ref_NAGIB_CIJEVI) receives the diameter: inner for
+                                    ' Field 5 (Ref_DN_CIJEVI) receives the diameter: inner for
                                     ' ID pipes, outer for OD pipes, e.g. 296.6 + 2·9.2 = 315.
                                     If Lista_ID_OD_cijevi_f2(xCIJ) = "ID" Then
-                                        Ref_NAGIB_CIJEVI = DataGridView1.Rows(xCIJ).Cells(16).Value
+                                        Ref_DN_CIJEVI = DataGridView1.Rows(xCIJ).Cells(16).Value
                                     Else
-                                        Ref_NAGIB_CIJEVI = (CDbl(DataGridView1.Rows(xCIJ).Cells(16).Value) + (2 * CDbl(Lista_debljina_stjenke_f2(xCIJ)))).ToString
+                                        Ref_DN_CIJEVI = (CDbl(DataGridView1.Rows(xCIJ).Cells(16).Value) + (2 * CDbl(Lista_debljina_stjenke_f2(xCIJ)))).ToString
                                     End If
 
                                     'OVDJE ide promjena dimenzija cijevi
@@ -2260,7 +2260,7 @@ index0w:
                                     myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_ESS_STIL), 2)
                                     myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_NAZIV_HIDRAULICKOG_DIJELA), 3)
                                     myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_STACIONAZA), 4)
-                                    myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_NAGIB_CIJEVI), 5)
+                                    myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_DN_CIJEVI), 5)
                                     myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_DULJINA_DIONICE_M), 6)
                                     myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_PROTJECNA_POVRSINA_UKUPNO), 7)
                                     myArray.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Ref_PROTJECNA_POVRSINA_KOMPAKTNA), 8)
@@ -2319,7 +2319,7 @@ index0w:
 
                                     ' Passes the same diameter and ID/OD data on to
                                     ' PROMJENA_DIMENZIJE_CIJEVI_U_UZDUZNOM_PRESJEKU.
-                                    PROMJENA_DIMENZIJE_CIJEVI_U_UZDUZNOM_PRESJEKU(Ref_OIB, acLine.Layer, Ref_NAGIB_CIJEVI, Lista_ID_OD_cijevi_f2(xCIJ), Lista_debljina_stjenke_f2(xCIJ))
+                                    PROMJENA_DIMENZIJE_CIJEVI_U_UZDUZNOM_PRESJEKU(Ref_OIB, acLine.Layer, Ref_DN_CIJEVI, Lista_ID_OD_cijevi_f2(xCIJ), Lista_debljina_stjenke_f2(xCIJ))
 
                                 End If
                             End If
@@ -2395,7 +2395,7 @@ index0w:
                     If JJ1 = 2 Then Ref_ESS_STIL = acTypValue.Value.ToString
                     If JJ1 = 3 Then Ref_NAZIV_HIDRAULICKOG_DIJELA = acTypValue.Value.ToString
                     If JJ1 = 4 Then Ref_STACIONAZA = acTypValue.Value.ToString
-                    If JJ1 = 5 Then Ref_NAGIB_CIJEVI = acTypValue.Value.ToString
+                    If JJ1 = 5 Then Ref_DN_CIJEVI = acTypValue.Value.ToString
                     If JJ1 = 6 Then Ref_DULJINA_DIONICE_M = acTypValue.Value.ToString
                     If JJ1 = 7 Then Ref_PROTJECNA_POVRSINA_UKUPNO = acTypValue.Value.ToString
                     If JJ1 = 8 Then Ref_PROTJECNA_POVRSINA_KOMPAKTNA = acTypValue.Value.ToString
@@ -2436,7 +2436,7 @@ index0w:
                     Ref_ESS_STIL = Ref_ESS_STIL.Replace(",", ".")
                     Ref_NAZIV_HIDRAULICKOG_DIJELA = Ref_NAZIV_HIDRAULICKOG_DIJELA.Replace(",", ".")
                     Ref_STACIONAZA = Ref_STACIONAZA.Replace(",", ".")
-                    Ref_NAGIB_CIJEVI = Ref_NAGIB_CIJEVI.Replace(",", ".")
+                    Ref_DN_CIJEVI = Ref_DN_CIJEVI.Replace(",", ".")
                     Ref_DULJINA_DIONICE_M = Ref_DULJINA_DIONICE_M.Replace(",", ".")
                     Ref_PROTJECNA_POVRSINA_UKUPNO = Ref_PROTJECNA_POVRSINA_UKUPNO.Replace(",", ".")
                     Ref_PROTJECNA_POVRSINA_KOMPAKTNA = Ref_PROTJECNA_POVRSINA_KOMPAKTNA.Replace(",", ".")
@@ -2469,7 +2469,7 @@ index0w:
                     Ref_ESS_STIL = Ref_ESS_STIL.Replace(".", ",")
                     Ref_NAZIV_HIDRAULICKOG_DIJELA = Ref_NAZIV_HIDRAULICKOG_DIJELA.Replace(".", ",")
                     Ref_STACIONAZA = Ref_STACIONAZA.Replace(".", ",")
-                    Ref_NAGIB_CIJEVI = Ref_NAGIB_CIJEVI.Replace(".", ",")
+                    Ref_DN_CIJEVI = Ref_DN_CIJEVI.Replace(".", ",")
                     Ref_DULJINA_DIONICE_M = Ref_DULJINA_DIONICE_M.Replace(".", ",")
                     Ref_PROTJECNA_POVRSINA_UKUPNO = Ref_PROTJECNA_POVRSINA_UKUPNO.Replace(".", ",")
                     Ref_PROTJECNA_POVRSINA_KOMPAKTNA = Ref_PROTJECNA_POVRSINA_KOMPAKTNA.Replace(".", ",")
@@ -2506,16 +2506,16 @@ index0w:
                             If Ref_OIB = Lista_Oib_cijevi_f2(xCIJ) Then
                                 If Ref_NAZIV_HIDRAULICKOG_DIJELA = "DN" Then
                                     If Lista_ID_OD_cijevi_f2(xCIJ) = "ID" Then
-                                        Ref_NAGIB_CIJEVI = DataGridView1.Rows(xCIJ).Cells(16).Value
+                                        Ref_DN_CIJEVI = DataGridView1.Rows(xCIJ).Cells(16).Value
                                     Else
-                                        Ref_NAGIB_CIJEVI = (CDbl(DataGridView1.Rows(xCIJ).Cells(16).Value) + (2 * CDbl(Lista_debljina_stjenke_f2(xCIJ)))).ToString
+                                        Ref_DN_CIJEVI = (CDbl(DataGridView1.Rows(xCIJ).Cells(16).Value) + (2 * CDbl(Lista_debljina_stjenke_f2(xCIJ)))).ToString
                                     End If
 
                                     If TypeOf acLine Is DBText Then
                                         Dim acMText As DBText = acLine
                                         ' The label becomes "DN" followed by the diameter, e.g.
                                         ' "DN315".
-                                        acMText.TextString = "DN" & Ref_NAGIB_CIJEVI.ToString
+                                        acMText.TextString = "DN" & Ref_DN_CIJEVI.ToString
                                     End If
                                 End If
                             End If

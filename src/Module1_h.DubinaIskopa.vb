@@ -88,8 +88,8 @@ Partial Module Module1_h
 									' 0.6 converted with the current culture reads "0.6" or "0,6",
 									' so its second character is the culture's decimal separator.
 									' The xdata fields are rewritten to use that separator.
-									Dim Ulongg As Double = 0.6
-									If Mid(Ulongg.ToString, 2, 1) = "." Then
+									Dim decimal_provjera As Double = 0.6
+									If Mid(decimal_provjera.ToString, 2, 1) = "." Then
 										ww_DUBINA_PREKOPA_1 = ww_DUBINA_PREKOPA_1.Replace(",", ".")
 										ww_DUBINA_PREKOPA_2 = ww_DUBINA_PREKOPA_2.Replace(",", ".")
 										ww_DUBINA_PREKOPA_3 = ww_DUBINA_PREKOPA_3.Replace(",", ".")
@@ -97,7 +97,7 @@ Partial Module Module1_h
 										ww_DUBINA_PREKOPA_5 = ww_DUBINA_PREKOPA_5.Replace(",", ".")
 										ww_DUBINA_PREKOPA_6 = ww_DUBINA_PREKOPA_6.Replace(",", ".")
 									End If
-									If Mid(Ulongg.ToString, 2, 1) = "," Then
+									If Mid(decimal_provjera.ToString, 2, 1) = "," Then
 										ww_DUBINA_PREKOPA_1 = ww_DUBINA_PREKOPA_1.Replace(".", ",")
 										ww_DUBINA_PREKOPA_2 = ww_DUBINA_PREKOPA_2.Replace(".", ",")
 										ww_DUBINA_PREKOPA_3 = ww_DUBINA_PREKOPA_3.Replace(".", ",")
@@ -205,10 +205,10 @@ Partial Module Module1_h
 										mCounter1 += 1
 									Next
 
-									Dim Ulongg As Double = 0.6
+									Dim decimal_provjera As Double = 0.6
 
 
-									If Mid(Ulongg.ToString, 2, 1) = "." Then
+									If Mid(decimal_provjera.ToString, 2, 1) = "." Then
 										ww_DUBINA_PREKOPA_1 = ww_DUBINA_PREKOPA_1.Replace(",", ".")
 										ww_DUBINA_PREKOPA_2 = ww_DUBINA_PREKOPA_2.Replace(",", ".")
 										ww_DUBINA_PREKOPA_3 = ww_DUBINA_PREKOPA_3.Replace(",", ".")
@@ -216,7 +216,7 @@ Partial Module Module1_h
 										ww_DUBINA_PREKOPA_5 = ww_DUBINA_PREKOPA_5.Replace(",", ".")
 										ww_DUBINA_PREKOPA_6 = ww_DUBINA_PREKOPA_6.Replace(",", ".")
 									End If
-									If Mid(Ulongg.ToString, 2, 1) = "," Then
+									If Mid(decimal_provjera.ToString, 2, 1) = "," Then
 										ww_DUBINA_PREKOPA_1 = ww_DUBINA_PREKOPA_1.Replace(".", ",")
 										ww_DUBINA_PREKOPA_2 = ww_DUBINA_PREKOPA_2.Replace(".", ",")
 										ww_DUBINA_PREKOPA_3 = ww_DUBINA_PREKOPA_3.Replace(".", ",")
@@ -252,7 +252,7 @@ Partial Module Module1_h
 		Dim doc As ZwSoft.ZwCAD.ApplicationServices.Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 		Dim db As Database
 		db = doc.Database
-		' Returned unchanged when no circle is found, when the manohle id is not in any list, or
+		' Returned unchanged when no circle is found, when the manhole id is not in any list, or
 		' when it sits at the end that has no neighbour.
 		Dim oib_c2 As String = "0ElneVo0"
 		Using trans As ZwSoft.ZwCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()

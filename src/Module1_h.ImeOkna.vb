@@ -45,7 +45,7 @@ Partial Module Module1_h
                     ' Every field starts as "0" for each block, so a block with a shorter xdata
                     ' list leaves the missing fields at "0".
                     Dim RED_BROJ As String = "0"
-                    Dim IME_STAMBENE_ZGRADE As String = "0"
+                    Dim OIB_OBJEKTA As String = "0"
                     Dim VRSTA_OBJEKTA As String = "0"
                     Dim OZNAKA_STANARA As String = "0"
                     Dim IME_PREZIME_STANARA As String = "0"
@@ -95,7 +95,7 @@ Partial Module Module1_h
                         While re.MoveNext
                             Dim tvc As TypedValue = re.Current
 
-                            If b = 1 Then IME_STAMBENE_ZGRADE = tvc.Value.ToString
+                            If b = 1 Then OIB_OBJEKTA = tvc.Value.ToString
                             If b = 2 Then VRSTA_OBJEKTA = tvc.Value.ToString
                             If b = 3 Then OZNAKA_STANARA = tvc.Value.ToString
                             If b = 4 Then IME_PREZIME_STANARA = tvc.Value.ToString
@@ -134,7 +134,7 @@ Partial Module Module1_h
                         ' or "0,6".
                         Dim X As Double = 0.6
                         ' Each value from position 2 onward is rewritten to use the current
-                        ' culture's decimal separator. IME_STAMBENE_ZGRADE is left as stored, so
+                        ' culture's decimal separator. OIB_OBJEKTA is left as stored, so
                         ' the comparison with oib_ob below uses the raw text.
                         If Mid(X.ToString, 2, 1) = "." Then
                             VRSTA_OBJEKTA = VRSTA_OBJEKTA.Replace(",", ".")
@@ -202,7 +202,7 @@ Partial Module Module1_h
                         ' Only the first block that is both an inspection manhole and tagged with
                         ' this object's code is used, even if more exist. And evaluates both
                         ' comparisons, which is harmless here.
-                        If VRSTA_OBJEKTA = "REVIZIJSKO OKNO" And oib_ob = IME_STAMBENE_ZGRADE Then
+                        If VRSTA_OBJEKTA = "REVIZIJSKO OKNO" And oib_ob = OIB_OBJEKTA Then
                             ' The insertion point is recorded before returning, so one call adds
                             ' at most one point to the list.
                             LISTA_TOCAKA_OKNA.Add(br.Position)

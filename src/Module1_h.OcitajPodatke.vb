@@ -71,7 +71,6 @@ Partial Module Module1_h
                     Dim acEnt As Entity = tr.GetObject(acObjId, OpenMode.ForRead)
 
                     If (TypeOf (acEnt) Is ZwSoft.ZwCAD.DatabaseServices.BlockReference) Then
-                        Dim acLin As ZwSoft.ZwCAD.DatabaseServices.BlockReference = acEnt
                         Dim brojac As Integer = 0
                         Dim Buffer As ResultBuffer = acEnt.GetXDataForApplication("ElneVo") 'dohvaća svu listu
                         ' A block without ElneVo data ends the whole scan here. The transaction is

@@ -145,14 +145,14 @@ Partial Module Module1_h
                                             ' at even positions and "C…" at odd positions. For
                                             ' example, "R1;C2;R3" passes, while "C1;R2" or "R1;R2"
                                             ' stops the whole fill with warning 477. Positions 0
-                                            ' and 1 are checked directly and keep tranmesion at 2,
+                                            ' and 1 are checked directly and keep parnost at 2,
                                             ' so only the index tests apply to them.
                                             For varijabla_1 = 0 To UBound(split_stringa)
-                                                Dim tranmesion As Double = 2
+                                                Dim parnost As Double = 2
                                                 If Not (varijabla_1 < 2) Then
-                                                    tranmesion = varijabla_1 Mod 2
+                                                    parnost = varijabla_1 Mod 2
                                                 End If
-                                                If varijabla_1 = 0 Or tranmesion = 0 Then
+                                                If varijabla_1 = 0 Or parnost = 0 Then
                                                     If (Microsoft.VisualBasic.Left(split_stringa(varijabla_1), 1) <> "R") Then
                                                         MsgBox(Lista_Prijevod_Hidraulika.Item(477) & ID_kanala, MsgBoxStyle.OkOnly, "ElneVo - Upozorenje")
                                                         acTrans.Dispose()
@@ -160,7 +160,7 @@ Partial Module Module1_h
                                                     End If
                                                 End If
 
-                                                If varijabla_1 = 1 Or tranmesion = 1 Then
+                                                If varijabla_1 = 1 Or parnost = 1 Then
                                                     If (Microsoft.VisualBasic.Left(split_stringa(varijabla_1), 1) <> "C") Then
                                                         MsgBox(Lista_Prijevod_Hidraulika.Item(477) & ID_kanala, MsgBoxStyle.OkOnly, "ElneVo - Upozorenje")
                                                         acTrans.Dispose()
@@ -270,11 +270,11 @@ Partial Module Module1_h
                                             Dim split_stringa5() As String
                                             split_stringa5 = ID_kanala5.Split(";")
                                             For varijabla_1 = 0 To UBound(split_stringa5)
-                                                Dim tranmesion As Double = 2
+                                                Dim parnost As Double = 2
                                                 If Not (varijabla_1 < 2) Then
-                                                    tranmesion = varijabla_1 Mod 2
+                                                    parnost = varijabla_1 Mod 2
                                                 End If
-                                                If varijabla_1 = 0 Or tranmesion = 0 Then
+                                                If varijabla_1 = 0 Or parnost = 0 Then
                                                     If (Microsoft.VisualBasic.Left(split_stringa5(varijabla_1), 1) <> "R") Then
                                                         MsgBox(Lista_Prijevod_Hidraulika.Item(477) & split_stringa(varijabla_45), MsgBoxStyle.OkOnly, "ElneVo - Upozorenje")
                                                         acTrans.Dispose()
@@ -282,7 +282,7 @@ Partial Module Module1_h
                                                     End If
                                                 End If
 
-                                                If varijabla_1 = 1 Or tranmesion = 1 Then
+                                                If varijabla_1 = 1 Or parnost = 1 Then
                                                     If (Microsoft.VisualBasic.Left(split_stringa5(varijabla_1), 1) <> "C") Then
                                                         MsgBox(Lista_Prijevod_Hidraulika.Item(477) & split_stringa(varijabla_45), MsgBoxStyle.OkOnly, "ElneVo - Upozorenje")
                                                         acTrans.Dispose()

@@ -100,11 +100,10 @@ Partial Module Module1_h
     Function PROMJENA_DIMENZIJE_CIJEVI_U_UZDUZNOM_PRESJEKU(ByVal OIB_C As String, ByVal LEJER_C As String, ByVal DN_CIJEVI As String, ByVal DN_ID As String, ByVal DEB_ST As String)
 
         Dim ID_C As String = "0"
-        Dim LEJER_C_P As String = "0"
-        Dim vrsta_C As String = "0"
-        Dim NAZIV_C As String = "0"
-        Dim visina_C As String = "0"
-        Dim C_TIP As String = "0"
+        Dim OZNAKA_C As String = "0"
+        Dim DN_STARI_C As String = "0"
+        Dim ID_OD_STARI_C As String = "0"
+        Dim DEB_ST_STARI_C As String = "0"
         Dim DN_C As String = "0"
 
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
@@ -162,16 +161,16 @@ Partial Module Module1_h
                                 ID_C = acXd.Value.ToString
                             End If
                             If i = 2 Then
-                                LEJER_C_P = acXd.Value.ToString
+                                OZNAKA_C = acXd.Value.ToString
                             End If
                             If i = 3 Then
-                                vrsta_C = acXd.Value.ToString
+                                DN_STARI_C = acXd.Value.ToString
                             End If
                             If i = 4 Then
-                                NAZIV_C = acXd.Value.ToString
+                                ID_OD_STARI_C = acXd.Value.ToString
                             End If
                             If i = 5 Then
-                                visina_C = acXd.Value.ToString
+                                DEB_ST_STARI_C = acXd.Value.ToString
                             End If
                             If i = 6 Then
                                 DN_C = acXd.Value.ToString
@@ -186,55 +185,55 @@ Partial Module Module1_h
                         Dim decimal_provjera As Double = 0.6
                         If Mid(decimal_provjera.ToString, 2, 1) = "." Then
                             ID_C = ID_C.Replace(",", ".")
-                            LEJER_C_P = LEJER_C_P.Replace(",", ".")
+                            OZNAKA_C = OZNAKA_C.Replace(",", ".")
 
-                            vrsta_C = vrsta_C.Replace(",", ".")
-                            NAZIV_C = NAZIV_C.Replace(",", ".")
-                            visina_C = visina_C.Replace(",", ".")
+                            DN_STARI_C = DN_STARI_C.Replace(",", ".")
+                            ID_OD_STARI_C = ID_OD_STARI_C.Replace(",", ".")
+                            DEB_ST_STARI_C = DEB_ST_STARI_C.Replace(",", ".")
                             DN_C = DN_C.Replace(",", ".")
                         End If
 
                         If Mid(decimal_provjera.ToString, 2, 1) = "," Then
                             ID_C = ID_C.Replace(".", ",")
-                            LEJER_C_P = LEJER_C_P.Replace(".", ",")
+                            OZNAKA_C = OZNAKA_C.Replace(".", ",")
 
-                            vrsta_C = vrsta_C.Replace(".", ",")
-                            NAZIV_C = NAZIV_C.Replace(".", ",")
-                            visina_C = visina_C.Replace(".", ",")
+                            DN_STARI_C = DN_STARI_C.Replace(".", ",")
+                            ID_OD_STARI_C = ID_OD_STARI_C.Replace(".", ",")
+                            DEB_ST_STARI_C = DEB_ST_STARI_C.Replace(".", ",")
                             DN_C = DN_C.Replace(".", ",")
                         End If
 
                         'IF HOODA
 
-                        If ID_C = OIB_C And LEJER_C_P = "GLC" Then
+                        If ID_C = OIB_C And OZNAKA_C = "GLC" Then
 
                             ' A flag other than ID or OD is treated as an inner diameter with zero
                             ' wall, so the whole new thickness counts as a change.
-                            If NAZIV_C = "ID" Or NAZIV_C = "OD" Then
+                            If ID_OD_STARI_C = "ID" Or ID_OD_STARI_C = "OD" Then
                             Else
-                                NAZIV_C = "ID"
-                                visina_C = "0"
+                                ID_OD_STARI_C = "ID"
+                                DEB_ST_STARI_C = "0"
                             End If
 
                             ' A DN_ID other than "ID" or "OD" leaves the new value as DN_CIJEVI,
                             ' which treats it as an inner diameter.
                             Dim DN_CIJEVI_UX As Double = CDbl(DN_CIJEVI)
-                            Dim DN_ID_UX As Double = CDbl(vrsta_C)
+                            Dim DN_ID_UX As Double = CDbl(DN_STARI_C)
 
                             'IF DN ID
-                            If NAZIV_C = "ID" Then
-                                DN_ID_UX = CDbl(vrsta_C)
+                            If ID_OD_STARI_C = "ID" Then
+                                DN_ID_UX = CDbl(DN_STARI_C)
                             End If
                             If DN_ID = "ID" Then
                                 DN_CIJEVI_UX = CDbl(DN_CIJEVI)
                             End If
 
                             'IF DN OD
-                            If NAZIV_C = "OD" Then
+                            If ID_OD_STARI_C = "OD" Then
                                 ' Both sides are reduced to the inner diameter: OD minus two
                                 ' walls. Example: old OD 315 with wall 12 gives 291. New ID 300
                                 ' gives +9 mm, so the line rises by 0.009 drawing units.
-                                DN_ID_UX = CDbl(vrsta_C) - (CDbl(visina_C) * 2)
+                                DN_ID_UX = CDbl(DN_STARI_C) - (CDbl(DEB_ST_STARI_C) * 2)
                             End If
                             If DN_ID = "OD" Then
                                 DN_CIJEVI_UX = CDbl(DN_CIJEVI) - (CDbl(DEB_ST) * 2)
@@ -258,7 +257,7 @@ Partial Module Module1_h
 
                             acTypValArP.SetValue(New TypedValue(1001, LEJER_C + "_P"), 0)
                             acTypValArP.SetValue(New TypedValue(1000, ID_C), 1)
-                            acTypValArP.SetValue(New TypedValue(1000, LEJER_C_P), 2)
+                            acTypValArP.SetValue(New TypedValue(1000, OZNAKA_C), 2)
 
                             acTypValArP.SetValue(New TypedValue(1000, DN_CIJEVI), 3)
                             acTypValArP.SetValue(New TypedValue(1000, DN_ID), 4)
@@ -272,31 +271,31 @@ Partial Module Module1_h
                         End If
 
                         'IF Mala TNP CIJEVI
-                        If ID_C = OIB_C And LEJER_C_P = "GLC1" Then
+                        If ID_C = OIB_C And OZNAKA_C = "GLC1" Then
 
-                            If NAZIV_C = "ID" Or NAZIV_C = "OD" Then
+                            If ID_OD_STARI_C = "ID" Or ID_OD_STARI_C = "OD" Then
                             Else
-                                NAZIV_C = "ID"
-                                visina_C = "0"
+                                ID_OD_STARI_C = "ID"
+                                DEB_ST_STARI_C = "0"
                             End If
 
                             Dim DN_CIJEVI_UX As Double = CDbl(DN_CIJEVI)
-                            Dim DN_ID_UX As Double = CDbl(vrsta_C)
+                            Dim DN_ID_UX As Double = CDbl(DN_STARI_C)
 
                             'IF DN ID
-                            If NAZIV_C = "ID" Then
+                            If ID_OD_STARI_C = "ID" Then
                                 ' Here both sides are reduced to inner diameter plus one wall (ID
                                 ' + t, or OD − t). Example: old ID 300 with wall 10 gives 310. New
                                 ' OD 315 with wall 12 gives 303, so the line drops by 0.007.
-                                DN_ID_UX = CDbl(vrsta_C) + CDbl(visina_C)
+                                DN_ID_UX = CDbl(DN_STARI_C) + CDbl(DEB_ST_STARI_C)
                             End If
                             If DN_ID = "ID" Then
                                 DN_CIJEVI_UX = CDbl(DN_CIJEVI) + CDbl(DEB_ST)
                             End If
 
                             'IF DN OD
-                            If NAZIV_C = "OD" Then
-                                DN_ID_UX = CDbl(vrsta_C) - CDbl(visina_C)
+                            If ID_OD_STARI_C = "OD" Then
+                                DN_ID_UX = CDbl(DN_STARI_C) - CDbl(DEB_ST_STARI_C)
                             End If
                             If DN_ID = "OD" Then
                                 DN_CIJEVI_UX = CDbl(DN_CIJEVI) - CDbl(DEB_ST)
@@ -316,7 +315,7 @@ Partial Module Module1_h
 
                             acTypValArP.SetValue(New TypedValue(1001, LEJER_C + "_P"), 0)
                             acTypValArP.SetValue(New TypedValue(1000, ID_C), 1)
-                            acTypValArP.SetValue(New TypedValue(1000, LEJER_C_P), 2)
+                            acTypValArP.SetValue(New TypedValue(1000, OZNAKA_C), 2)
 
                             acTypValArP.SetValue(New TypedValue(1000, DN_CIJEVI), 3)
                             acTypValArP.SetValue(New TypedValue(1000, DN_ID), 4)
@@ -331,14 +330,14 @@ Partial Module Module1_h
 
                         'IF CIJEV NA BETONSKIM ONASLONCIMA
 
-                        If ID_C = OIB_C And LEJER_C_P = "DLC" Then
+                        If ID_C = OIB_C And OZNAKA_C = "DLC" Then
                             ' These lines keep their position; only their stored diameter, flag
                             ' and thickness are refreshed.
                             Dim acTypValArP(6) As TypedValue
 
                             acTypValArP.SetValue(New TypedValue(1001, LEJER_C + "_P"), 0)
                             acTypValArP.SetValue(New TypedValue(1000, ID_C), 1)
-                            acTypValArP.SetValue(New TypedValue(1000, LEJER_C_P), 2)
+                            acTypValArP.SetValue(New TypedValue(1000, OZNAKA_C), 2)
 
                             acTypValArP.SetValue(New TypedValue(1000, DN_CIJEVI), 3)
                             acTypValArP.SetValue(New TypedValue(1000, DN_ID), 4)
@@ -350,16 +349,16 @@ Partial Module Module1_h
                             acLinija.XData = rb2
                         End If
 
-                        If ID_C = OIB_C And LEJER_C_P = "DLC1" Then
-                            If NAZIV_C = "ID" Or NAZIV_C = "OD" Then
+                        If ID_C = OIB_C And OZNAKA_C = "DLC1" Then
+                            If ID_OD_STARI_C = "ID" Or ID_OD_STARI_C = "OD" Then
                             Else
-                                NAZIV_C = "ID"
-                                visina_C = "0"
+                                ID_OD_STARI_C = "ID"
+                                DEB_ST_STARI_C = "0"
                             End If
 
                             ' These lines follow the wall thickness alone and move down as it
                             ' grows. Example: wall 10 to 12 lowers them by 0.002.
-                            Dim PROMJENA_DEBLJINE_CIJEVI As Double = CDbl(DEB_ST) - CDbl(visina_C)
+                            Dim PROMJENA_DEBLJINE_CIJEVI As Double = CDbl(DEB_ST) - CDbl(DEB_ST_STARI_C)
 
                             If Not PROMJENA_DEBLJINE_CIJEVI = 0 Then
                                 PROMJENA_DEBLJINE_CIJEVI = PROMJENA_DEBLJINE_CIJEVI * 0.001
@@ -372,7 +371,7 @@ Partial Module Module1_h
 
                             acTypValArP.SetValue(New TypedValue(1001, LEJER_C + "_P"), 0)
                             acTypValArP.SetValue(New TypedValue(1000, ID_C), 1)
-                            acTypValArP.SetValue(New TypedValue(1000, LEJER_C_P), 2)
+                            acTypValArP.SetValue(New TypedValue(1000, OZNAKA_C), 2)
 
                             acTypValArP.SetValue(New TypedValue(1000, DN_CIJEVI), 3)
                             acTypValArP.SetValue(New TypedValue(1000, DN_ID), 4)
@@ -385,14 +384,14 @@ Partial Module Module1_h
 
                         End If
 
-                        If ID_C = OIB_C And LEJER_C_P = "DEBS" Then
-                            If NAZIV_C = "ID" Or NAZIV_C = "OD" Then
+                        If ID_C = OIB_C And OZNAKA_C = "DEBS" Then
+                            If ID_OD_STARI_C = "ID" Or ID_OD_STARI_C = "OD" Then
                             Else
-                                NAZIV_C = "ID"
-                                visina_C = "0"
+                                ID_OD_STARI_C = "ID"
+                                DEB_ST_STARI_C = "0"
                             End If
 
-                            Dim PROMJENA_DEBLJINE_STJENKE As Double = CDbl(DEB_ST) - CDbl(visina_C)
+                            Dim PROMJENA_DEBLJINE_STJENKE As Double = CDbl(DEB_ST) - CDbl(DEB_ST_STARI_C)
 
                             If Not PROMJENA_DEBLJINE_STJENKE = 0 Then
                                 PROMJENA_DEBLJINE_STJENKE = PROMJENA_DEBLJINE_STJENKE * 0.001
@@ -405,7 +404,7 @@ Partial Module Module1_h
 
                             acTypValArP.SetValue(New TypedValue(1001, LEJER_C + "_P"), 0)
                             acTypValArP.SetValue(New TypedValue(1000, ID_C), 1)
-                            acTypValArP.SetValue(New TypedValue(1000, LEJER_C_P), 2)
+                            acTypValArP.SetValue(New TypedValue(1000, OZNAKA_C), 2)
 
                             acTypValArP.SetValue(New TypedValue(1000, DN_CIJEVI), 3)
                             acTypValArP.SetValue(New TypedValue(1000, DN_ID), 4)
@@ -485,16 +484,16 @@ Partial Module Module1_h
                                 ID_C = acXd.Value.ToString
                             End If
                             If i = 2 Then
-                                LEJER_C_P = acXd.Value.ToString
+                                OZNAKA_C = acXd.Value.ToString
                             End If
                             If i = 3 Then
-                                vrsta_C = acXd.Value.ToString
+                                DN_STARI_C = acXd.Value.ToString
                             End If
                             If i = 4 Then
-                                NAZIV_C = acXd.Value.ToString
+                                ID_OD_STARI_C = acXd.Value.ToString
                             End If
                             If i = 5 Then
-                                visina_C = acXd.Value.ToString
+                                DEB_ST_STARI_C = acXd.Value.ToString
                             End If
                             If i = 6 Then
                                 DN_C = acXd.Value.ToString
@@ -505,26 +504,26 @@ Partial Module Module1_h
                         Dim decimal_provjera As Double = 0.6
                         If Mid(decimal_provjera.ToString, 2, 1) = "." Then
                             ID_C = ID_C.Replace(",", ".")
-                            LEJER_C_P = LEJER_C_P.Replace(",", ".")
+                            OZNAKA_C = OZNAKA_C.Replace(",", ".")
 
-                            vrsta_C = vrsta_C.Replace(",", ".")
-                            NAZIV_C = NAZIV_C.Replace(",", ".")
-                            visina_C = visina_C.Replace(",", ".")
+                            DN_STARI_C = DN_STARI_C.Replace(",", ".")
+                            ID_OD_STARI_C = ID_OD_STARI_C.Replace(",", ".")
+                            DEB_ST_STARI_C = DEB_ST_STARI_C.Replace(",", ".")
                             DN_C = DN_C.Replace(",", ".")
                         End If
 
                         If Mid(decimal_provjera.ToString, 2, 1) = "," Then
                             ID_C = ID_C.Replace(".", ",")
-                            LEJER_C_P = LEJER_C_P.Replace(".", ",")
+                            OZNAKA_C = OZNAKA_C.Replace(".", ",")
 
-                            vrsta_C = vrsta_C.Replace(".", ",")
-                            NAZIV_C = NAZIV_C.Replace(".", ",")
-                            visina_C = visina_C.Replace(".", ",")
+                            DN_STARI_C = DN_STARI_C.Replace(".", ",")
+                            ID_OD_STARI_C = ID_OD_STARI_C.Replace(".", ",")
+                            DEB_ST_STARI_C = DEB_ST_STARI_C.Replace(".", ",")
                             DN_C = DN_C.Replace(".", ",")
                         End If
 
                         'PROMJENA PJERVOTEKSTA KOD "L"
-                        If ID_C = OIB_C And LEJER_C_P = "TDN" Then
+                        If ID_C = OIB_C And OZNAKA_C = "TDN" Then
                             ' The label uses DN_CIJEVI exactly as passed, whether it is an ID or
                             ' OD value. The text's own XData is not updated.
                             TEXT_DN.TextString = "DN" & DN_CIJEVI
