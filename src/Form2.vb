@@ -1065,8 +1065,6 @@ index00:
                         If Lista_ID_OD_cijevi_f2(s) = "OD" Then
                             MMPPoo = (CDbl(MMPPoo) - 2 * CDbl(MMP123)).ToString
 
-                        Else
-                            MMPPoo = MMPPoo
                         End If
 
 
@@ -2032,7 +2030,6 @@ index0w:
 
         ' These hold the fields of the current entity and are not reset between entities. A buffer
         ' shorter than 31 entries therefore keeps the later fields from the previous entity.
-        Dim Ref_INDEX As String = "0"
         Dim Ref_OIB As String = "0"
         Dim Ref_ESS_STIL As String = "0"
         Dim Ref_NAZIV_HIDRAULICKOG_DIJELA As String = "0"

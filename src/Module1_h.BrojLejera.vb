@@ -13,7 +13,6 @@ Partial Module Module1_h
     Public Function vrati_broj_lejera_ro(oib_ob As String) As String
         ' Every field starts as "0", so data with fewer items still leaves each variable with a
         ' value for the separator rewrite and the comparison.
-        Dim l0 As String = "0"
         Dim l1 As String = "0"
         Dim l2 As String = "0"
         Dim l3 As String = "0"
@@ -68,7 +67,7 @@ Partial Module Module1_h
                 ' Blocks are checked in selection order, and the first one that matches ends the
                 ' search.
                 For Each ptr As Object In filteredObjIds
-                    Dim Line As Entity = CType(MyTrans10.GetObject(ptr, OpenMode.ForRead), Entity)
+                    Dim Line As Entity = MyTrans10.GetObject(ptr, OpenMode.ForRead)
                     If TypeOf Line Is BlockReference Then
                         Dim bin As BlockReference = Line
                         ' Item 0 of the list returned by GetXDataForApplication is the application
@@ -140,16 +139,16 @@ Partial Module Module1_h
                             End If
 
                             If brojac = 16 Then
-                                Lp03 = typed_Value.Value.ToString
+                                LP03 = typed_Value.Value.ToString
                             End If
                             If brojac = 17 Then
-                                Lp903 = typed_Value.Value.ToString
+                                LP903 = typed_Value.Value.ToString
                             End If
                             If brojac = 18 Then
-                                Lp0ks3 = typed_Value.Value.ToString
+                                LP0ks3 = typed_Value.Value.ToString
                             End If
                             If brojac = 19 Then
-                                Lp90ks3 = typed_Value.Value.ToString
+                                LP90ks3 = typed_Value.Value.ToString
                             End If
 
                             If brojac = 20 Then
@@ -214,10 +213,10 @@ Partial Module Module1_h
                             LP90 = LP90.Replace(",", ".")
                             LP0ks = LP0ks.Replace(",", ".")
                             LP90ks = LP90ks.Replace(",", ".")
-                            Lp03 = Lp03.Replace(",", ".")
-                            Lp903 = Lp903.Replace(",", ".")
-                            Lp0ks3 = Lp0ks3.Replace(",", ".")
-                            Lp90ks3 = Lp90ks3.Replace(",", ".")
+                            LP03 = LP03.Replace(",", ".")
+                            LP903 = LP903.Replace(",", ".")
+                            LP0ks3 = LP0ks3.Replace(",", ".")
+                            LP90ks3 = LP90ks3.Replace(",", ".")
                             Lp04 = Lp04.Replace(",", ".")
                             Lp904 = Lp904.Replace(",", ".")
                             Lp0ks4 = Lp0ks4.Replace(",", ".")
@@ -247,10 +246,10 @@ Partial Module Module1_h
                             LP90 = LP90.Replace(".", ",")
                             LP0ks = LP0ks.Replace(".", ",")
                             LP90ks = LP90ks.Replace(".", ",")
-                            Lp03 = Lp03.Replace(".", ",")
-                            Lp903 = Lp903.Replace(".", ",")
-                            Lp0ks3 = Lp0ks3.Replace(".", ",")
-                            Lp90ks3 = Lp90ks3.Replace(".", ",")
+                            LP03 = LP03.Replace(".", ",")
+                            LP903 = LP903.Replace(".", ",")
+                            LP0ks3 = LP0ks3.Replace(".", ",")
+                            LP90ks3 = LP90ks3.Replace(".", ",")
                             Lp04 = Lp04.Replace(".", ",")
                             Lp904 = Lp904.Replace(".", ",")
                             Lp0ks4 = Lp0ks4.Replace(".", ",")

@@ -20,7 +20,6 @@ Partial Module Module1_h
 		Dim ww_DUBINA_PREKOPA_4 As String = "0"
 		Dim ww_DUBINA_PREKOPA_5 As String = "0"
 		Dim ww_DUBINA_PREKOPA_6 As String = "0"
-		Dim ww_DUBINA_PREKOPA_7 As String = "0"
 
 		' dohvat dokumenta i baze 
 		Dim doc As ZwSoft.ZwCAD.ApplicationServices.Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -39,7 +38,6 @@ Partial Module Module1_h
 				For Each blockSelId In blockSelIds
 					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
 					Dim databaseBlockReferences As ZwSoft.ZwCAD.DatabaseServices.BlockReference = ent
-					Dim mCounter As Integer = 0
 					' Read under lejer_r, which the filter asked for, so a block on another layer
 					' does not end the call.
 					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication(lejer_r & "_P")
@@ -146,7 +144,6 @@ Partial Module Module1_h
 		Dim ww_DUBINA_PREKOPA_4 As String = "0"
 		Dim ww_DUBINA_PREKOPA_5 As String = "0"
 		Dim ww_DUBINA_PREKOPA_6 As String = "0"
-		Dim ww_DUBINA_PREKOPA_7 As String = "0"
 
 		' dohvat dokumenta i baze 
 		Dim doc As ZwSoft.ZwCAD.ApplicationServices.Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -165,7 +162,6 @@ Partial Module Module1_h
 				For Each blockSelId In blockSelIds
 					Dim ent As ZwSoft.ZwCAD.DatabaseServices.Entity = trans.GetObject(blockSelId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
 					Dim databaseBlockReferences As ZwSoft.ZwCAD.DatabaseServices.BlockReference = ent
-					Dim mCounter As Integer = 0
 					Dim ulazioIzlaz As ZwSoft.ZwCAD.DatabaseServices.ResultBuffer = ent.GetXDataForApplication(lejer_r & "_P")
 					' Returning here leaves the transaction uncommitted, so label changes already
 					' made in this call are discarded.

@@ -44,7 +44,6 @@ Partial Module Module1_h
                 For Each oId As ObjectId In ids
                     ' Every field starts as "0" for each block, so a block with a shorter xdata
                     ' list leaves the missing fields at "0".
-                    Dim RED_BROJ As String = "0"
                     Dim OIB_OBJEKTA As String = "0"
                     Dim VRSTA_OBJEKTA As String = "0"
                     Dim OZNAKA_STANARA As String = "0"

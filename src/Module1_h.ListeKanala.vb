@@ -17,7 +17,6 @@ Partial Module Module1_h
     ''' holding the defaults.
     ''' </summary>
     Public Sub ispuni_LISTE_kanalima()
-        Dim lvwMain As New System.Windows.Forms.ListViewItem
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         ' All lists are emptied first, so after a full run they hold only what this pass found.
@@ -77,15 +76,13 @@ Partial Module Module1_h
                     End If
 
                     ' Otherwise collect the X data
-                    Dim rb As ResultBuffer
-                    rb = rbCollection
                     kanal = ""
 
 
                     ' Item 0 of the buffer is the application name and item 1 is the first stored
                     ' value. Only item 1 is kept as the channel text, and any later items are
                     ' ignored.
-                    For Each tv As TypedValue In rb
+                    For Each tv As TypedValue In rbCollection
 
 
                         If ix = 1 Then
@@ -162,14 +159,13 @@ Partial Module Module1_h
                                 End If
 
                                 ' Otherwise collect the X data
-                                Dim rb_k As ResultBuffer = rbCollection_k
 
 
 
                                 ' Settings layout: item 1 is the name, item 2 the type and item 3
                                 ' the drainage. Writing at tvs4 uses the same order, so both
                                 ' places must change together.
-                                For Each tv As TypedValue In rb_k
+                                For Each tv As TypedValue In rbCollection_k
 
                                     If k = 1 Then
 
@@ -266,7 +262,6 @@ Partial Module Module1_h
 
                         Using acTrans7 As Transaction = db.TransactionManager.StartTransaction()
 
-                            Dim selectedIDs_7 As New ObjectIdCollection
 
                             ' Prepare filter
                             Dim tvs7(1) As TypedValue
@@ -275,7 +270,6 @@ Partial Module Module1_h
                             Dim selectionFilter7 As SelectionFilter = New SelectionFilter(tvs7)
 
                             'Select the objects in the drawing
-                            Dim ArmitureEditor7 As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                             Dim result7 As PromptSelectionResult
                             result7 = ArmitureEditor.SelectAll(selectionFilter7)
 
@@ -375,13 +369,12 @@ Partial Module Module1_h
                                     End If
 
                                     ' Otherwise collect the X data
-                                    Dim rb_k11 As ResultBuffer = rbCollection11
 
 
 
                                     ' Uses the same layout as the single-channel read: item 1 is
                                     ' the name, item 2 the type and item 3 the drainage.
-                                    For Each tv11 As TypedValue In rb_k11
+                                    For Each tv11 As TypedValue In rbCollection11
 
                                         If k11 = 1 Then
 
@@ -466,7 +459,6 @@ Partial Module Module1_h
 
                             Using acTrans_x10 As Transaction = db.TransactionManager.StartTransaction()
 
-                                Dim selectedIDs_x10 As New ObjectIdCollection
 
                                 ' Prepare filter
                                 Dim tvsx10(1) As TypedValue
@@ -476,7 +468,6 @@ Partial Module Module1_h
                                 Dim selectionFilterx10 As SelectionFilter = New SelectionFilter(tvsx10)
 
                                 'Select the objects in the drawing
-                                Dim ArmitureEditor_x10 As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
                                 Dim resultx10 As PromptSelectionResult
                                 resultx10 = ArmitureEditor.SelectAll(selectionFilterx10)
 

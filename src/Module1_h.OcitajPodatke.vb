@@ -13,7 +13,6 @@ Partial Module Module1_h
     ''' </summary>
     Public Sub ocitaj_podatke_ro(ByVal oib_ob As String, lejer As String)
 
-        Dim vrijednost_XDATA As String = "0"
 
         Dim doc As Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -279,7 +278,6 @@ Partial Module Module1_h
     ''' </summary>
     Public Sub ocitaj_podatke_CIJEV(ByVal oib_ob As String, lejer As String)
 
-        Dim vrijednost_XDATA As String = "0"
 
         Dim doc As Document = ZwSoft.ZwCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database

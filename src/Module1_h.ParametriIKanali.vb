@@ -499,7 +499,6 @@ Partial Module Module1_h
 
         Else
 
-            Dim vrati As String
             ' Empty segments are kept, so "A;;B" reverses to "B;;A".
             Dim array_OIB As String() = OIB_POSTOJECEG_KANALA.Split(";"c)
             Dim text_za_slanje As String = ""
@@ -514,9 +513,7 @@ Partial Module Module1_h
                     iD = iD - 1
                 End If
             Next
-            vrati = text_za_slanje
-
-            Return vrati
+            Return text_za_slanje
 
         End If
 
@@ -595,7 +592,6 @@ Partial Module Module1_h
 
         Else
 
-            Dim vrati As String
             Dim array_OIB As String() = OIB_POSTOJECEG_KANALA.Split(";"c)
             Dim text_za_slanje As String = ""
             Dim iD As Integer = UBound(array_OIB)
@@ -609,9 +605,7 @@ Partial Module Module1_h
                     iD = iD - 1
                 End If
             Next
-            vrati = text_za_slanje
-
-            Return vrati
+            Return text_za_slanje
 
         End If
 

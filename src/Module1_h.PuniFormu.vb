@@ -93,7 +93,6 @@ Partial Module Module1_h
                         ' A value without ";" is a single channel id. The Else branch below
                         ' handles a list of ids and runs the same checks for each one.
                         If InStr(1, ID_kanala, ";") = 0 Then
-                            ID_kanala = ID_kanala
 
                             If ID_kanala <> "" Then
 
@@ -397,7 +396,6 @@ Partial Module Module1_h
         End If
         ' # do u je sada sve popunjeno treba tako ponavljati ukopodje
 
-        Dim varijabla_3 As Double = 0
 
         OBRISI_LIST_1.Clear()
 
